@@ -1,0 +1,3 @@
+Namespace DownloadManager
+Public Delegate Sub DownloadCompletedEvent(ByVal sender As DownloadItem)
+End Namespace

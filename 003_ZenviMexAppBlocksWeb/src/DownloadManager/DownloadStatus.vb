@@ -1,0 +1,6 @@
+Namespace DownloadManager
+Public Enum DownloadStatus
+	Running
+	Paused
+End Enum
+End Namespace
