@@ -102,6 +102,7 @@ Public Class Options
 		chkExplorer.Visible = False
 		chkAutoRename.Checked = ToolzOptions.AutoRenameZip
 		chkRecurse.Checked = ToolzOptions.RecurseFolders
+		chkAutoRenameBin.Checked = ToolzOptions.RenameBins
 		chkLeaveFiles.Checked = ToolzOptions.DeleteOldFiles
 		chkAutoCue.Checked = ToolzOptions.AutoCreateCueText
 		TextBox1.Text = ToolzOptions.NamingFormat
@@ -140,13 +141,14 @@ Public Class Options
 
 		Options.AutoRenameZip = chkAutoRename.Checked
 		Options.RecurseFolders = chkRecurse.Checked
+		Options.RenameBins = chkAutoRenameBin.Checked
 		Options.AutoCreateCueText = chkAutoCue.Checked
 		Options.DeleteOldFiles = chkLeaveFiles.Checked
 		Options.NamingFormat = TextBox1.Text
 
 		Select Case cboEncoder.Text.Substring(0, 3)
 			Case "OGG"
-				Options.AudioEncoder = MP3GToolz4.Utilities.ConfigOptions.ToolzOptions.defEncoder.OggVorbis
+				Options.AudioEncoder = MP3GToolz4.Utilities.ConfigOptions.ToolzOptions.defEncoder.OGG
 			Case "MP3"
 				Options.AudioEncoder = MP3GToolz4.Utilities.ConfigOptions.ToolzOptions.defEncoder.MP3
 			Case "WMA"

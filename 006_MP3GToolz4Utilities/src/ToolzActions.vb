@@ -20,7 +20,7 @@ Public Class ToolzActions
     End Enum
 
     ''' <summary>
-    ''' Options are loaded once here. Some actions reload them before writing cue files.
+    ''' Options are loaded here and again when each action starts, so saved changes are seen.
     ''' </summary>
     Public Sub New(ByVal EventProc As StatusHandler)
         ST = EventProc
@@ -755,6 +755,7 @@ Public Class ToolzActions
         _InitialFolder = folder
         _StartTime = Now
         _CancelFlag = False
+        TOptions.LoadOptions()
         ' GetActionText has no text for Check_For_Internet_Update, and that action also skips the
         ' search.
         If action <> defAction.Check_For_Internet_Update Then
