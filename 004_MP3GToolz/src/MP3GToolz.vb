@@ -551,39 +551,39 @@ Public Class MP3GToolz
 
         Select Case Action
             Case "Convert Zip To Bin"
-                Utility.ProcessAction(ToolzActions.defAction.ConvertZipToBin, CStr(lPath.Tag))
+                Utility.ProcessAction(ToolzActions.defAction.Zip_To_Bin, CStr(lPath.Tag))
             Case "Convert Audio+G To Bin"
-                Utility.ProcessAction(ToolzActions.defAction.ConvertMediaToBin, CStr(lPath.Tag))
+                Utility.ProcessAction(ToolzActions.defAction.AudioG_To_Bin, CStr(lPath.Tag))
             Case "Convert Zip To Audio+G"
-                Utility.ProcessAction(ToolzActions.defAction.ConvertZipToMedia, CStr(lPath.Tag))
+                Utility.ProcessAction(ToolzActions.defAction.Zip_To_AudioG, CStr(lPath.Tag))
             Case "Convert CD+G To Bin"
                 If GrabCDGOutputOptions() = True Then
-                    Utility.ProcessAction(ToolzActions.defAction.ConvertFromCDGToBin, CStr(lPath.Tag))
+                    Utility.ProcessAction(ToolzActions.defAction.CDG_To_Bin, CStr(lPath.Tag))
                 End If
             Case "Convert CD+G To Audio+G"
                 If GrabCDGOutputOptions() = True Then
-                    Utility.ProcessAction(ToolzActions.defAction.ConvertFromCDGToMedia, CStr(lPath.Tag))
+                    Utility.ProcessAction(ToolzActions.defAction.CDG_To_AudioG, CStr(lPath.Tag))
                 End If
             Case "Convert CD+G To Zip"
                 If GrabCDGOutputOptions() = True Then
-                    Utility.ProcessAction(ToolzActions.defAction.ConvertFromCDGToZip, CStr(lPath.Tag))
+                    Utility.ProcessAction(ToolzActions.defAction.CDG_To_Zip, CStr(lPath.Tag))
                 End If
             Case "Convert Bin To Zip"
-                Utility.ProcessAction(ToolzActions.defAction.ConvertBinToZip, CStr(lPath.Tag))
+                Utility.ProcessAction(ToolzActions.defAction.Bin_To_Zip, CStr(lPath.Tag))
             Case "Convert Bin To Audio+G"
-                Utility.ProcessAction(ToolzActions.defAction.ConvertBinToMedia, CStr(lPath.Tag))
+                Utility.ProcessAction(ToolzActions.defAction.Bin_To_AudioG, CStr(lPath.Tag))
             Case "Convert Audio+G To Zip"
-                Utility.ProcessAction(ToolzActions.defAction.ConvertMediaToZip, CStr(lPath.Tag))
+                Utility.ProcessAction(ToolzActions.defAction.AudioG_To_Zip, CStr(lPath.Tag))
             Case "Cleanup the Filename"
-                Utility.ProcessAction(ToolzActions.defAction.CleanupFilename, CStr(lPath.Tag))
+                Utility.ProcessAction(ToolzActions.defAction.Cleanup_Filename, CStr(lPath.Tag))
             Case "Cleanup the Filenames"
-                Utility.ProcessAction(ToolzActions.defAction.CleanupFilenames, CStr(lPath.Tag))
+                Utility.ProcessAction(ToolzActions.defAction.Cleanup_Filenames, CStr(lPath.Tag))
             Case "Play Audio+G"
                 PlayAudioG()
             Case "Rename Files from Internet"
-                Utility.ProcessAction(ToolzActions.defAction.RenameFromInternet, CStr(lPath.Tag))
+                Utility.ProcessAction(ToolzActions.defAction.Rename_Files_From_Internet, CStr(lPath.Tag))
             Case "Check for an update to this software"
-                Utility.ProcessAction(ToolzActions.defAction.CheckUpdate, "http://www.vendor.example/")
+                Utility.ProcessAction(ToolzActions.defAction.Check_For_Internet_Update, "http://www.vendor.example/")
                 ' The application is exiting, so FinishUpProgress is skipped.
                 Application.Exit()
                 Exit Sub
@@ -735,7 +735,7 @@ Public Class MP3GToolz
         Dim pos As Double = 0
         Dim len As Double = 0
         Me.TurnOnOffPlayerStuff()
-        If Player.StreamState = ZenviMex.IxneVo.iFilePlayer.FilePlayState.Playing Then
+        If Player.StreamState = ZenviMex.IxneVo.iFilePlayer.FilePlayState.Running Then
             bPlay.Enabled = False
             bStop.Enabled = True
             pos = Player.StreamPosition
@@ -767,7 +767,7 @@ Public Class MP3GToolz
     ''' Enabled is written only when the state changes, not on every 50 ms tick.
     ''' </summary>
     Private Sub TurnOnOffPlayerStuff()
-        If Player.StreamState = ZenviMex.IxneVo.iFilePlayer.FilePlayState.Playing Then
+        If Player.StreamState = ZenviMex.IxneVo.iFilePlayer.FilePlayState.Running Then
             If pEQ.Enabled = False Then
                 tbVolume.Enabled = True
                 pEQ.Enabled = True

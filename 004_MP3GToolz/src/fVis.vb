@@ -1,4 +1,4 @@
-Imports MP3GToolz.Utilities
+Imports MP3GToolz4.Utilities
 Imports System.ComponentModel
 Partial Public Class fVis
 

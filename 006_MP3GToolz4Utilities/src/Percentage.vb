@@ -1,6 +1,6 @@
 Option Strict On
 Option Explicit On
-Module Percentage
+Public Module Percentage
 
     Public Function PercentDone(ByVal intDone As Long, ByVal intMax As Long) As Integer
         ' A zero intMax makes the conversion fail. The error is skipped and the result stays 0.

@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On
 Imports System.IO
-Module TextFiles
+Public Module TextFiles
     Public Sub WriteTextFile(ByVal filename As String, ByVal inData As String)
         ' An existing file is deleted first, then written afresh.
         If File.Exists(filename) Then
