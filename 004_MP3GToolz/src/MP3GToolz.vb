@@ -580,6 +580,8 @@ Public Class MP3GToolz
                 Utility.ProcessAction(ToolzActions.defAction.Cleanup_Filenames, CStr(lPath.Tag))
             Case "Play Audio+G"
                 PlayAudioG()
+            Case "Create Cue/Text File"
+                Utility.ProcessAction(ToolzActions.defAction.Create_Cue_And_Text_Files, CStr(lPath.Tag))
             Case "Rename Files from Internet"
                 Utility.ProcessAction(ToolzActions.defAction.Rename_Files_From_Internet, CStr(lPath.Tag))
             Case "Check for an update to this software"

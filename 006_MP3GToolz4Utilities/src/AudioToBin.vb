@@ -67,6 +67,7 @@ Public Class AudioToBin
         ST = eventProc
     End Sub
     Private Function LoadAudioFile() As Boolean
+        If _AudioFilename Is Nothing Then Return False
         ' The decoder is chosen by file extension, ignoring case. Any extension not listed here
         ' goes to the generic BASS decoder.
         If _AudioFilename.ToLower(System.Globalization.CultureInfo.CurrentCulture).EndsWith(".wma") Then
@@ -130,6 +131,8 @@ Public Class AudioToBin
         ' the audio stream runs out. A partial graphics block is dropped.
         Do
             j = Bass.BASS_ChannelGetData(_StreamID, b(0), LoopMax)
+            ' A short last read leaves silence, not the previous block's audio, after the bytes read.
+            If j < LoopMax Then Array.Clear(b, Math.Max(j, 0), LoopMax - Math.Max(j, 0))
             cdgBuffer = br.ReadBytes(LoopMaxCDG)
             If cdgBuffer.Length < LoopMaxCDG Then Exit Do
             For i = 0 To LoopMax - 1

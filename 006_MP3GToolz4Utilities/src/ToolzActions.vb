@@ -234,6 +234,7 @@ Public Class ToolzActions
         Listbox1.Items.Add("Play Audio+G")
         Listbox1.Items.Add("Convert Zip To Bin")
         Listbox1.Items.Add("Convert Zip To Audio+G")
+        Listbox1.Items.Add("Cleanup the Filename")
         Listbox1.Items.Add("Check for an update to this software")
     End Sub
 
@@ -253,6 +254,7 @@ Public Class ToolzActions
         Listbox1.Items.Add("Convert Bin To Audio+G")
         Listbox1.Items.Add("Rename Files from Internet")
         Listbox1.Items.Add("Create Cue/Text File")
+        Listbox1.Items.Add("Cleanup the Filenames")
         Listbox1.Items.Add("Check for an update to this software")
     End Sub
 
@@ -374,9 +376,9 @@ Public Class ToolzActions
         TotalPercent = Percentage.PercentDone(FullPercent, 100, _CurrentPart, Search.SearchResults.Count)
         ST(FullPercent, TotalPercent, "Converting: " + _CurrentObject, GetElapsedString, _CancelFlag)
         ' _CancelFlag is handed to ST by reference, so the status handler can request
-        ' cancellation. This line then assigns the worker's flag last, so that value is what the
-        ' per-file loops in ProcessAction see.
-        _CancelFlag = cancelFlag
+        ' cancellation. This line then hands that flag to the worker, so a cancel stops the
+        ' conversion as well as the per-file loops in ProcessAction.
+        cancelFlag = _CancelFlag
     End Sub
 
     Private Sub UnzipCallback(ByVal filePercent As Integer, ByRef cancelFlag As Boolean)
@@ -394,7 +396,7 @@ Public Class ToolzActions
         End If
         TotalPercent = Percentage.PercentDone(FullPercent, 100, _CurrentPart, Search.SearchResults.Count)
         ST(FullPercent, TotalPercent, "Unzipping: " + _CurrentObject, GetElapsedString, _CancelFlag)
-        _CancelFlag = cancelFlag
+        cancelFlag = _CancelFlag
     End Sub
 
     Private Sub BinToWavCallback(ByVal filePercent As Integer, ByRef cancelFlag As Boolean)
@@ -421,7 +423,7 @@ Public Class ToolzActions
         End If
         TotalPercent = Percentage.PercentDone(FullPercent, 100, _CurrentPart, Search.SearchResults.Count)
         ST(FullPercent, TotalPercent, "Converting: " + _CurrentObject, GetElapsedString, _CancelFlag)
-        _CancelFlag = cancelFlag
+        cancelFlag = _CancelFlag
     End Sub
 
     Private Sub WavToAudioCallback(ByVal filePercent As Integer, ByRef cancelFlag As Boolean)
@@ -446,7 +448,7 @@ Public Class ToolzActions
         End If
         TotalPercent = Percentage.PercentDone(FullPercent, 100, _CurrentPart, Search.SearchResults.Count)
         ST(FullPercent, TotalPercent, "Encoding: " + _CurrentObject, GetElapsedString, _CancelFlag)
-        _CancelFlag = cancelFlag
+        cancelFlag = _CancelFlag
     End Sub
 
     Private Sub ZipCallback(ByVal filePercent As Integer, ByRef cancelFlag As Boolean)
@@ -464,7 +466,7 @@ Public Class ToolzActions
         End If
         TotalPercent = Percentage.PercentDone(FullPercent, 100, _CurrentPart, Search.SearchResults.Count)
         ST(FullPercent, TotalPercent, "Zipping: " + _CurrentObject, GetElapsedString, _CancelFlag)
-        _CancelFlag = cancelFlag
+        cancelFlag = _CancelFlag
     End Sub
 
     Private Sub CDGCallback(ByVal filePercent As Integer, ByRef cancelFlag As Boolean, ByVal speed As String)
@@ -488,7 +490,7 @@ Public Class ToolzActions
         ' While ripping, the elapsed-time field also carries the drive speed, e.g. "00:01:10
         ' Speed: ...".
         ST(FullPercent, TotalPercent, "Ripping: " + _CurrentObject, GetElapsedString() + "   Speed: " + speed, _CancelFlag)
-        _CancelFlag = cancelFlag
+        cancelFlag = _CancelFlag
     End Sub
 
 #Region "Action Routines"
@@ -811,11 +813,8 @@ Public Class ToolzActions
                         If _CancelFlag Then Exit For
                         If F <> Search.SearchResults.Item(I).DirectoryName Then
                             F = Search.SearchResults.Item(I).DirectoryName
-                            ST(50, 100, "Writing Cue File For: " + System.IO.Path.GetFileName(F), GetElapsedString, _CancelFlag)
-                            CueTextFiles.WriteCueFile(F)
-
                             ST(100, 100, "Writing Text File For: " + System.IO.Path.GetFileName(F), GetElapsedString, _CancelFlag)
-                            CueTextFiles.WriteTxtFile(F, "*.bin")
+                            CueTextFiles.WriteTxtFile(F, "*.zip")
                         End If
                     Next
                 End If
@@ -973,6 +972,18 @@ Public Class ToolzActions
                 '1 of 1 file operations
                 TotalFileActions = 1
                 CurrentFileAction = 1
+                F = ""
+                For I = 0 To Search.SearchResults.Count - 1
+                    If _CancelFlag Then Exit For
+                    If F <> Search.SearchResults.Item(I).DirectoryName Then
+                        F = Search.SearchResults.Item(I).DirectoryName
+                        ST(50, 100, "Writing Cue File For: " + System.IO.Path.GetFileName(F), GetElapsedString, _CancelFlag)
+                        CueTextFiles.WriteCueFile(F)
+
+                        ST(100, 100, "Writing Text File For: " + System.IO.Path.GetFileName(F), GetElapsedString, _CancelFlag)
+                        CueTextFiles.WriteTxtFile(F, "*.bin")
+                    End If
+                Next
 
             Case defAction.Play_AudioG
                 TotalFileActions = 1

@@ -85,12 +85,12 @@ Public Class WavToAudioG
             ' Replace is case-sensitive: "C:\k\song.wav" gives "C:\k\song.mp3", but ".WAV" is
             ' left in place.
             _AudioFilename = f.Replace(".wav", ".mp3")
-            If File.Exists(f & "mp3") Then
+            If File.Exists(_AudioFilename) Then
                 Exit Sub
             End If
         ElseIf Encoder = EncodeType.OGG Then
             _AudioFilename = f.Replace(".wav", ".ogg")
-            If File.Exists(f & "ogg") Then
+            If File.Exists(_AudioFilename) Then
                 Exit Sub
             End If
         End If
@@ -109,10 +109,10 @@ Public Class WavToAudioG
         End If
 
         ' The lone "-" makes oggenc read PCM from standard input and makes lame take standard
-        ' input as its source. BASS_Encode_Start feeds that input. Both commands fix the rate
-        ' at 128 kbps.
-        EncodeCommands(0) = "oggenc.exe -b 128 -o """ & f.Replace(".wav", "") & ".ogg"" -"
-        EncodeCommands(1) = "lame.exe -b 128 - """ & f.Replace(".wav", "") & ".mp3"""
+        ' input as its source. BASS_Encode_Start feeds that input. Both commands take the rate
+        ' from Bitrate.
+        EncodeCommands(0) = "oggenc.exe -b " & _Bitrate & " -o """ & f.Replace(".wav", "") & ".ogg"" -"
+        EncodeCommands(1) = "lame.exe -b " & _Bitrate & " - """ & f.Replace(".wav", "") & ".mp3"""
 
         ' A decode-only stream plays nothing and advances only as BASS_ChannelGetData pulls
         ' data from it.
@@ -142,9 +142,9 @@ Public Class WavToAudioG
 
         If _CancelFlag Then
             If Encoder = EncodeType.MP3 Then
-                File.Delete(f & "mp3")
+                File.Delete(_AudioFilename)
             ElseIf Encoder = EncodeType.OGG Then
-                File.Delete(f & "ogg")
+                File.Delete(_AudioFilename)
             End If
         End If
 
