@@ -116,8 +116,6 @@ Public Class AudioToZip
         ZIP.QuietFlag = True
         ZIP.AllQuiet = True
 
-        ZIP.ActionDZ = CDZipNET.DZACTION.DZ_ZIP
-
         Dim vr As VersionResource
 
         vr = New VersionResource
@@ -128,6 +126,8 @@ Public Class AudioToZip
         vr = Nothing
 
         ZIP.AddCommentFlag = True
+
+        ZIP.ActionDZ = CDZipNET.DZACTION.DZ_ZIP
 
         ' Any result other than ZR_OK shows a message and sets _ErrorFlag, which keeps DoAction
         ' from deleting the sources.
