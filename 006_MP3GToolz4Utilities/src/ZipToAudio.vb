@@ -48,7 +48,7 @@ Public Class ZipToAudio
     ''' </summary>
     Private Function Unzip(ByVal folder As String) As Boolean
         Dim name As String = IO.Path.GetFileNameWithoutExtension(ZipFilename)
-        If Not folder.EndsWith("\") Then folder += "\"
+        folder = New ZenviMex.AppBlocks.WindowsForms.File().FixPath(folder)
         Try
             Using zip As New ICSharpCode.SharpZipLib.Zip.ZipFile(ZipFilename)
                 Dim total As Long = 1, done As Long = 0 ' from 1, so an empty zip divides safely
