@@ -63,20 +63,32 @@ namespace Un4seen.BassLib21
             if (r.Pos >= r.Pcm.Length) r.State = BASS_ACTIVE.BASS_ACTIVE_STOPPED;
         }
 
-        internal static string Native(string p) { return Path.DirectorySeparatorChar == '/' ? p.Replace('\\', '/') : p; }
+        // A path as a native tool can open it: '\\' turned to '/', each part matched without case (as MONO_IOMAP does).
+        internal static string Native(string p)
+        {
+            if (Path.DirectorySeparatorChar != '/') return p;
+            p = p.Replace('\\', '/');
+            if (File.Exists(p) || Directory.Exists(p)) return p;
+            string cur = p.StartsWith("/") ? "/" : ".";
+            foreach (var part in p.Split(new[] { '/' }, StringSplitOptions.RemoveEmptyEntries))
+                cur = (Directory.Exists(cur) ? Directory.GetFileSystemEntries(cur).FirstOrDefault(e => string.Equals(Path.GetFileName(e), part, StringComparison.OrdinalIgnoreCase)) : null) ?? Path.Combine(cur, part);
+            return cur;
+        }
         internal static string Quote(string a) { return "\"" + a.Replace("\\", "\\\\").Replace("\"", "\\\"") + "\""; }
 
         // Decodes any file ffmpeg reads to 44.1 kHz 16-bit stereo PCM; a .raw/.pcm file is taken as that PCM.
         internal static int Decode(string file, int flags)
         {
-            if (file == null || !File.Exists(file)) return Err(Bass_ErrorCodes.BASS_ERROR_FILEOPEN);
+            if (file == null || !File.Exists(file = Native(file))) return Err(Bass_ErrorCodes.BASS_ERROR_FILEOPEN);
             string ext = Path.GetExtension(file).ToLowerInvariant();
             string raw = ext == ".raw" || ext == ".pcm" ? "-f s16le -ar 44100 -ac 2 " : "";
-            var psi = new ProcessStartInfo("ffmpeg", "-nostdin -v error " + raw + "-i " + Quote(Native(file)) + " -f s16le -ac 2 -ar 44100 -")
+            var psi = new ProcessStartInfo("ffmpeg", "-nostdin -v error " + raw + "-i " + Quote(file) + " -f s16le -ac 2 -ar 44100 -")
             { UseShellExecute = false, RedirectStandardOutput = true, RedirectStandardError = true };
             var ms = new MemoryStream();
             int code;
-            using (var p = Process.Start(psi))
+            Process started;
+            try { started = Process.Start(psi); } catch (Exception) { return Err(Bass_ErrorCodes.BASS_ERROR_FILEFORM); }
+            using (var p = started)
             {
                 p.ErrorDataReceived += (s, e) => { };
                 p.BeginErrorReadLine();
@@ -246,7 +258,7 @@ namespace Un4seen.BassLib21
             Buffer.BlockCopy(r.Pcm, (int)r.Pos, data, 0, count);
             if (c.Vol < 100)
                 for (int i = 0; i + 1 < count; i += 2) { short s = (short)(BitConverter.ToInt16(data, i) * c.Vol / 100); data[i] = (byte)s; data[i + 1] = (byte)(s >> 8); }
-            if (c.Decode) { r.Pos += count; if (!fft && c.Enc != null) c.Enc.StandardInput.BaseStream.Write(data, 0, count); }
+            if (c.Decode) { r.Pos += count; if (!fft && c.Enc != null) try { c.Enc.StandardInput.BaseStream.Write(data, 0, count); } catch (IOException) { } }
             if (!fft) { Marshal.Copy(data, 0, (IntPtr)p, count); return count; }
             int m = n / 4; var re = new float[m]; var im = new float[m];
             for (int i = 0; i < m && i * 4 + 3 < count; i++)
@@ -377,7 +389,7 @@ namespace Un4seen.BassLib21
         // 0x20000 the frames are read whole (75 a second), otherwise only their audio.
         public static int BASS_CD_StreamCreateFile(string file, CDStreamCreate flags)
         {
-            if (file == null || !File.Exists(file)) return Bass.Err(Bass.Bass_ErrorCodes.BASS_ERROR_FILEOPEN);
+            if (file == null || !File.Exists(file = Bass.Native(file))) return Bass.Err(Bass.Bass_ErrorCodes.BASS_ERROR_FILEOPEN);
             var raw = File.ReadAllBytes(file); int n = raw.Length / 2448;
             if (n == 0) return Bass.Err(Bass.Bass_ErrorCodes.BASS_ERROR_FILEFORM);
             var c = new Bass.Chan { Decode = ((int)flags & 0x200000) != 0 };
@@ -393,7 +405,7 @@ namespace Un4seen.BassLib21
         public enum BASS_ENCODE_STARTFLAGS { }
 
         // Runs the encoder named first on the command line (lame.exe -> lame) with the rest of its
-        // arguments (paths with '/'), writes a WAV header for the PCM left on the channel to its
+        // arguments (paths made native), writes a WAV header for the PCM left on the channel to its
         // standard input, and from then on every block BASS_ChannelGetData reads from the channel.
         public static int BASS_Encode_Start(int chan, string cmdline, BASS_ENCODE_STARTFLAGS flags, object proc, int user)
         {
@@ -406,7 +418,7 @@ namespace Un4seen.BassLib21
                 else { sb.Append(ch); any = true; }
             }
             if (args.Count == 0) return Bass.Err(Bass.Bass_ErrorCodes.BASS_ERROR_FILEOPEN);
-            var psi = new ProcessStartInfo(Path.GetFileNameWithoutExtension(Bass.Native(args[0])), string.Join(" ", args.Skip(1).Select(a => Bass.Quote(Bass.Native(a)))))
+            var psi = new ProcessStartInfo(Path.GetFileNameWithoutExtension(args[0].Replace('\\', '/')), string.Join(" ", args.Skip(1).Select(a => Bass.Quote(a.IndexOfAny(new[] { '/', '\\' }) < 0 ? a : Bass.Native(a)))))
             { UseShellExecute = false, RedirectStandardInput = true, RedirectStandardOutput = true, RedirectStandardError = true };
             Process p;
             try { p = Process.Start(psi); } catch (Exception) { return Bass.Err(Bass.Bass_ErrorCodes.BASS_ERROR_FILEOPEN); }
