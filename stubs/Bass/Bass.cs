@@ -117,7 +117,7 @@ namespace Un4seen.BassLib21
                 case Bass_ErrorCodes.BASS_ERROR_DECODE: return "The channel is a decoding channel";
                 case Bass_ErrorCodes.BASS_ERROR_FILEFORM: return "Unsupported file format";
                 case Bass_ErrorCodes.BASS_ERROR_ENDED: return "The channel has reached the end";
-                default: return "Some other mystery error";
+                default: return "Unknown error";
             }
         }
 
