@@ -22,7 +22,8 @@ namespace OrmLib
 		Lesser,
 		GreaterOrEqual,
 		LesserOrEqual,
-		Not
+		Not,
+		Equal = Exact, EqualTo = Exact
 	}
 	#endregion 
 
@@ -57,7 +58,8 @@ namespace OrmLib
 	public enum SortDirection 
 	{
 		Ascending,
-		Descending
+		Descending,
+		Ascend = Ascending, Descend = Descending
 	}
 
 }
