@@ -18,9 +18,10 @@ namespace OrmLib
 		public static string FormatCurrency(decimal amount)
 		{
 			NumberFormatInfo nfi= new NumberFormatInfo();
+			nfi.CurrencySymbol = "$";
 
 			    // GetFormat with its own type returns nfi itself. The format therefore comes from
-			    // a new, culture-independent NumberFormatInfo, not from the thread culture.
+			    // a new, culture-independent NumberFormatInfo with the dollar sign, not from the thread culture.
 			    return amount.ToString("c", (IFormatProvider)nfi.GetFormat(nfi.GetType()));
 		}
 

@@ -1,0 +1,144 @@
+using System;
+using System.Collections;
+using System.Collections.Specialized;
+using System.Data;
+using System.IO;
+using System.Web.UI.WebControls;
+using OrmLib;
+using Xunit;
+
+namespace Libraries.Tests
+{
+	public class OrmLibHelperTests
+	{
+		[Fact]
+		public void TypeHelperWritesValuesAsSqlLiteralsInTheInsert()
+		{
+			DataSet ds = new DataSet();
+			DataTable t = ds.Tables.Add("T");
+			foreach (Type type in new Type[] { typeof(int), typeof(bool), typeof(double), typeof(DateTime), typeof(byte[]), typeof(string), typeof(string) })
+				t.Columns.Add("C" + t.Columns.Count, type);
+			t.PrimaryKey = new DataColumn[] { t.Columns[0] };
+			t.Rows.Add(7, true, 1.5, new DateTime(2004, 5, 23, 14, 25, 10, 487), new byte[] { 10, 255 }, "O'Brien", null);
+			string sql = new DataManagerBase("", ds).CommitAllDebug();
+			Assert.Contains("VALUES\t( 7, 1, 1.5, CONVERT(DATETIME,'2004-05-23 14:25:10:487',121), 0x0AFF, N'O''Brien', default)", sql);
+			Assert.Equal("NOT LIKE", TypeHelper.GetOperator(MatchType.NotLike));
+		}
+
+		[Fact]
+		public void ValidatorChecksCardsPasswordsNumbersDatesAndLetters()
+		{
+			Assert.True(Validator.ValidateCreditCard("4111 1111-1111 1111"));
+			Assert.False(Validator.ValidateCreditCard("4111 1111"));
+			StringDictionary lang = new StringDictionary();
+			lang["Error.InvalidPassword"] = "invalid";
+			lang["Error.SelectPasswordsNotMatch"] = "differ";
+			Assert.Empty(Validator.IsValidPassword("secret_1", "secret_1", lang));
+			Assert.Equal(new object[] { "invalid", "differ" }, Validator.IsValidPassword("sec ret", "other1", lang).ToArray());
+			Assert.True(Validator.IsNumeric("12.5"));
+			Assert.False(Validator.IsNumeric("12a"));
+			Assert.True(Validator.IsDate("2004-05-23"));
+			Assert.False(Validator.IsDate("no date"));
+			Assert.True(Validator.IsAlphaOnly("Karaoke"));
+			Assert.False(Validator.IsAlphaOnly("Kara oke"));
+		}
+
+		[Fact]
+		public void FormatterGivesDollarsAndHex()
+		{
+			Assert.Equal("$1,234.50", Formatter.FormatCurrency(1234.5m));
+			Assert.Equal("1,234.50", Formatter.FormatCurrencyNoDollar(1234.5m));
+			Assert.Equal("00107F", Formatter.ToHex(new byte[] { 0, 16, 127 }));
+		}
+
+		[Fact]
+		public void ParseHelperSplitsEmailsTagsAndQueryStrings()
+		{
+			Assert.Equal("example.com", ParseHelper.ParseEmail("joe@example.com").DomainPart);
+			Assert.Equal("joe@example.com", ParseHelper.ToEmail("joe", "example.com"));
+			Assert.Equal("x", ParseHelper.ExtractTextBetween("a<b>x</b>", "<b>", "</b>", false));
+			Assert.Equal("<b>x</b>", ParseHelper.ExtractTextBetween("a<b>x</b>", "<b>", "</b>", true));
+			StringDictionary parms = ParseHelper.ParseQueryString("a=1&b=&A=2&c");
+			Assert.Equal("1", parms["a"]);
+			Assert.Equal("", parms["b"]);
+			Assert.Equal("", parms["c"]);
+			Assert.Equal(3, parms.Count);
+		}
+
+		[Fact]
+		public void EmailSplitsValidatesAndFormats()
+		{
+			Email email = new Email("joe@mail.example.com");
+			Assert.Equal(@"com\example\mail", email.PathPart);
+			Assert.Equal("joe.mail.example.com", email.ToWebFormat());
+			Assert.True(Email.ValidateEmail("joe@example.com"));
+			Assert.False(Email.ValidateEmail("joe@example"));
+			Assert.Equal(new string[] { "a@b.com", "c@d.org" }, Email.ValidateMultipleEmails("a@b.com;c@d.org"));
+			Assert.Null(Email.ValidateMultipleEmails("a@b.com bad"));
+			Assert.Equal(new string[] { "bad" }, Email.ValidateArrayOfEmails(new string[] { "a@b.com", "", "bad" }));
+		}
+
+		public class Row { public string Name; public MatchType Match; }
+
+		[Fact]
+		public void FileToolsReadsWritesConfigAndCsv()
+		{
+			string dir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
+			Directory.CreateDirectory(dir);
+			try
+			{
+				string file = Path.Combine(dir, "a.txt");
+				FileTools.OverwriteFile(file, "a=b=c\r\nd=e\r\nlast=x");
+				Hashtable map = FileTools.ToConfigMap(file);
+				Assert.Equal("b=c", map["a"]);
+				Assert.Equal("e", map["d"]);
+				Assert.Equal(2, map.Count);
+				FileTools.CreateFileNoOverWrite(file, "other");
+				Assert.Equal("a=b=c\r\nd=e\r\nlast=x", FileTools.ToString(file));
+				FileTools.OverwriteFile(file, new byte[] { 1, 2 });
+				Assert.Equal(new byte[] { 1, 2 }, FileTools.ToByteArray(file));
+				FileTools.OverwriteFile(file, "one,startswith\r\n\r\ntwo,\n");
+				ArrayList rows = FileTools.CsvToArrayOfTypedStruct(file, ',', typeof(Row));
+				Assert.Equal(2, rows.Count);
+				Assert.Equal(MatchType.StartsWith, ((Row)rows[0]).Match);
+				Assert.Equal("two", ((Row)rows[1]).Name);
+				Assert.Equal(MatchType.Exact, ((Row)rows[1]).Match);
+			}
+			finally { Directory.Delete(dir, true); }
+		}
+
+		[Fact]
+		public void GeneratorGivesEightCharactersWithoutVowels()
+		{
+			string s = Generator.GenerateRandomString();
+			Assert.Matches("^[1-5b-df-hj-np-tv-z]{8}$", s);
+		}
+
+		[Fact]
+		public void ObjectPropertyComparerSortsByPropertyWithNullsFirst()
+		{
+			ArrayList list = new ArrayList { new Email("b@x.com"), new Email(), new Email("a@y.com") };
+			list.Sort(new ObjectPropertyComparer("NamePart"));
+			Assert.Equal(new object[] { "", "a", "b" }, new object[] { ((Email)list[0]).NamePart, ((Email)list[1]).NamePart, ((Email)list[2]).NamePart });
+			((Email)list[0]).NamePart = null;
+			Assert.Equal(-1, new ObjectPropertyComparer("NamePart").Compare(list[0], list[1]));
+		}
+
+		[Fact]
+		public void WebHelpersFillTablesAndLists()
+		{
+			Assert.Matches("^[b-df-hj-km-np-tv-z2-5]{8}$", WebHelpers.GenerateRandomString());
+			Table t = new Table();
+			WebHelpers.AddTableRow(t, "a", null);
+			t.Rows[0].Cells[1].HorizontalAlign = HorizontalAlign.Right;
+			WebHelpers.AddTableRow(t, "b", "");
+			Assert.Equal("&nbsp;", t.Rows[1].Cells[1].Text);
+			Assert.Equal(HorizontalAlign.Right, t.Rows[1].Cells[1].HorizontalAlign);
+			DropDownList list = new DropDownList();
+			WebHelpers.PopulateListNameValues(list, new[] { "One", "Two" }, new[] { "1", "2" }, "2");
+			Assert.Equal("Two", list.SelectedItem.Text);
+			Hashtable selected = WebHelpers.GetSelectionsHash(list.Items);
+			Assert.True(selected.ContainsKey("2") && selected.Count == 1);
+		}
+	}
+}
