@@ -50,7 +50,7 @@ Public Class QueryString
         For strPair = 0 To queryCol.Count - 1
             strQueryItem = queryCol.GetKey(strPair)
             strQueryText = objects.UrlDecode(queryCol.Get(queryCol.GetKey(strPair)))
-            Select Case Mid(strQueryItem, 1, 2).ToUpper(Globalization.CultureInfo.CurrentCulture)
+            Select Case Mid(strQueryItem, 1, 2).ToUpper(CultureInfo.CurrentCulture)
                 Case "C_"
                     strSql = strSql & "@" & Regex.Replace(Mid(strQueryItem, 3), "[^\w]", "") & " = '" & Replace(strQueryText, "'", "''") & "', "
                 Case "L_"
@@ -62,7 +62,7 @@ Public Class QueryString
                         strSql = strSql & "@" & Regex.Replace(Mid(strQueryItem, 3), "[^\w]", "") & " = '" & Replace(strQueryText, "'", "''") & "', "
                     End If
                 Case "S_"
-                    strSql = strSql & "@" & Regex.Replace(Mid(strQueryItem, 3), "[^\w]", "") & " = '%" & Replace(strQueryText, "'", "''") & "', "
+                    strSql = strSql & "@" & Regex.Replace(Mid(strQueryItem, 3), "[^\w]", "") & " = '" & Replace(strQueryText, "'", "''") & "%', "
             End Select
         Next
         If strSql.EndsWith(", ") Then
@@ -84,7 +84,7 @@ Public Class QueryString
         For strPair = 0 To queryCol.Count - 1
             strQueryItem = queryCol.GetKey(strPair)
             strQueryText = objects.UrlDecode(queryCol.Get(queryCol.GetKey(strPair)))
-            Select Case Mid(strQueryItem, 1, 2).ToUpper(Globalization.CultureInfo.CurrentCulture)
+            Select Case Mid(strQueryItem, 1, 2).ToUpper(CultureInfo.CurrentCulture)
                 Case "C_"
                     strSql = strSql & "&" & strQueryItem & "=" & objects.UrlEncode(strQueryText)
                 Case "L_"
@@ -112,7 +112,7 @@ Public Class QueryString
         For strPair = 0 To queryCol.Count - 1
             strQueryItem = queryCol.GetKey(strPair)
             strQueryText = objects.UrlDecode(queryCol.Get(queryCol.GetKey(strPair)))
-            Select Case Mid(strQueryItem, 1, 2).ToUpper(Globalization.CultureInfo.CurrentCulture)
+            Select Case Mid(strQueryItem, 1, 2).ToUpper(CultureInfo.CurrentCulture)
                 Case "C_"
                     strSql = strSql & "[" & Mid(strQueryItem, 3).Replace("]", "]]") & "] = '" & strQueryText.Replace("'", "''") & "' AND "
                 Case "L_"
@@ -146,7 +146,7 @@ Public Class QueryString
     Public Sub ComboOptions(ByVal sql As String, ByVal field01 As String, ByVal field02 As String, ByVal combo01 As Object, ByVal defaultValue As String)
         Dim item As SqlClient.SqlCommand
         Dim record As SqlClient.SqlDataReader
-        Dim cnx As New SqlConnection(Configuration.ConfigurationSettings.AppSettings("ConnStr"))
+        Dim cnx As New SqlConnection(System.Configuration.ConfigurationSettings.AppSettings("ConnStr"))
         Dim objCbo As System.Web.UI.WebControls.ListItem
 
         item = New SqlClient.SqlCommand(sql, cnx)
