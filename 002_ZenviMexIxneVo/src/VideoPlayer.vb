@@ -216,7 +216,7 @@ Public Class VideoPlayer
             Debug.WriteLine("Getting DirectShow interfaces")
 
             ' Get type for filter graph
-            t = Type.GetTypeFromCLSID(Clsid.FilterGraph)
+            t = GetType(FilterGraph)
             If t Is Nothing Then
                 Throw New System.NotSupportedException("DirectX (8.1 or higher) not installed?")
             End If

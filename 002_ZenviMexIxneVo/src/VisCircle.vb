@@ -232,7 +232,7 @@ Public Class VisCircle
             If VideoPreview IsNot Nothing Then
                 ' Both controls get the same bitmap object, which the next frame draws into again.
                 ' Errors are ignored so one failing control does not stop the other.
-                VideoPreview.Image = bit
+                CType(VideoPreview, PictureBox).Image = bit
             End If
         Catch ex As Exception
 
@@ -240,7 +240,7 @@ Public Class VisCircle
 
         Try
             If VideoOutput IsNot Nothing Then
-                VideoOutput.Image = bit
+                CType(VideoOutput, PictureBox).Image = bit
             End If
         Catch ex As Exception
 

@@ -231,7 +231,7 @@ Public Class VisSpectCircle
             If VideoPreview IsNot Nothing Then
                 ' The same bitmap goes to both targets and is redrawn in place on the next frame.
                 ' Control errors are ignored.
-                VideoPreview.Image = bit
+                CType(VideoPreview, PictureBox).Image = bit
             End If
         Catch ex As Exception
 
@@ -239,7 +239,7 @@ Public Class VisSpectCircle
 
         Try
             If VideoOutput IsNot Nothing Then
-                VideoOutput.Image = bit
+                CType(VideoOutput, PictureBox).Image = bit
             End If
         Catch ex As Exception
 
