@@ -1,0 +1,60 @@
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Xunit
+Imports ZenviMex.IxneVo
+
+''' <summary>A temp folder with generated audio (ffmpeg lavfi), removed on Dispose.</summary>
+Public Class IxneVoTempDir
+    Implements IDisposable
+    Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "ixnevo" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(Dir)
+    End Sub
+
+    ''' <summary>Silence, a 440 Hz tone from toneFrom to toneTo seconds, silence up to seconds.</summary>
+    Public Function Audio(ByVal name As String, ByVal seconds As Double, ByVal toneFrom As Double, ByVal toneTo As Double) As String
+        Dim file As String = Path.Combine(Dir, name)
+        Dim expr As String = String.Format(Globalization.CultureInfo.InvariantCulture, "aevalsrc=if(between(t\,{0}\,{1})\,0.5*sin(2*PI*440*t)\,0):s=44100:d={2}", toneFrom, toneTo, seconds)
+        Dim p As Process = Process.Start(New ProcessStartInfo("ffmpeg", "-v error -y -f lavfi -i """ & expr & """ -ac 2 """ & file & """") With {.UseShellExecute = False})
+        p.WaitForExit()
+        Assert.Equal(0, p.ExitCode)
+        Return file
+    End Function
+
+    Public Function Cdg(ByVal name As String, ByVal seconds As Integer) As String
+        Dim file As String = Path.Combine(Dir, name)
+        IO.File.WriteAllBytes(file, New Byte(7200 * seconds - 1) {})
+        Return file
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(Dir, True)
+    End Sub
+End Class
+
+Public Class IxneVoPlayerTests
+
+    <Fact>
+    Public Sub VideoPlayerPlaysACdgOnTheGraphClock()
+        Using t As New IxneVoTempDir, pb As New PictureBox
+            Dim vp As New VideoPlayer
+            vp.Filename = t.Cdg("song.cdg", 3)
+            vp.VideoOutput = pb
+            vp.Load()
+            Assert.Equal(3.0F, vp.StreamLength)
+            vp.Play()
+            Assert.Equal(iFilePlayer.FilePlayState.Running, vp.StreamState)
+            Thread.Sleep(300)
+            Dim pos As Single = vp.StreamPosition
+            Assert.InRange(pos, 0.2F, 1.0F)
+            vp.StreamPosition = 2
+            Assert.InRange(vp.StreamPosition, 2.0F, 2.5F)
+            vp.Stop()
+            Assert.Equal(iFilePlayer.FilePlayState.Stopped, vp.StreamState)
+            Assert.Equal(0.0F, vp.StreamPosition)
+        End Using
+    End Sub
+
+End Class
