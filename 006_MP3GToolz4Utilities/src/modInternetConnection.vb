@@ -1,5 +1,5 @@
 Option Explicit On
-Module modInternetConnection
+Module mInternetConnection
 
     ' Windows prr038.doc MSDN Papers: Troubleshooting & Manipulating TCP/IP
     '
