@@ -37,6 +37,43 @@ End Class
 Public Class IxneVoPlayerTests
 
     <Fact>
+    Public Sub OpenFilePicksThePlayerByExtension()
+        For Each ext As String In {".mp3", ".ogg", ".wav"}
+            Assert.IsType(Of AudioPlayer)(FilePlayerFactory.OpenFile("a" & ext))
+        Next
+        For Each ext As String In {".cdg", ".bin", ".mpg"}
+            Assert.IsType(Of VideoPlayer)(FilePlayerFactory.OpenFile("a" & ext))
+        Next
+        Assert.Null(FilePlayerFactory.OpenFile("a.xyz"))
+    End Sub
+
+    <Fact>
+    Public Sub AudioGPlaysWithItsGraphicsAsTheProgramDrivesIt()
+        Using t As New IxneVoTempDir, pb As New PictureBox
+            Dim mp3 As String = t.Audio("song.mp3", 4, 0, 4)
+            t.Cdg("song.cdg", 4)
+            FilePlayerFactory.InitBass()
+            Dim p As iFilePlayer = FilePlayerFactory.OpenFile(mp3)
+            p.VideoOutput = pb
+            p.Load()
+            p.Play()
+            Assert.Equal(iFilePlayer.FilePlayState.Running, p.StreamState)
+            Assert.Equal(4.0F, p.StreamLength)
+            Assert.True(p.UsesDirectShow) ' the .cdg beside it is loaded and running
+            Thread.Sleep(1600)
+            Assert.InRange(p.StreamPosition, 1.0F, 2.0F)
+            p.AudioKey = 2 ' as tbKey does
+            p.StreamVolume = 40
+            Assert.Equal(40S, p.StreamVolume)
+            p.Stop()
+            p.Close()
+            Assert.Equal(iFilePlayer.FilePlayState.Stopped, p.StreamState)
+            Assert.False(p.UsesDirectShow)
+            FilePlayerFactory.TerminateBass()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub VideoPlayerPlaysACdgOnTheGraphClock()
         Using t As New IxneVoTempDir, pb As New PictureBox
             Dim vp As New VideoPlayer
