@@ -13,12 +13,13 @@ Public Class RenameFromInternetTests
     Private ReadOnly Reports As New List(Of String)
 
     Public Sub New()
+        ProgramConfig.Use()
         Directory.CreateDirectory(Folder)
         Dim catalogue As String = Path.Combine(Folder, "catalogue.txt")
         File.WriteAllText(catalogue, "SC8101-05" & vbTab & "AC/DC" & vbTab & "Back In Black" & vbTab & "SC01" & vbTab & "5" & vbLf &
                                      "abba waterloo" & vbTab & "ABBA" & vbTab & "Waterloo" & vbTab & "SC02" & vbTab & "12" & vbLf)
         Dim url As New Uri(Configuration.ConfigurationManager.AppSettings("WebRenameUrl"))
-        Dim script As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "webrename.py")
+        Dim script As String = Path.Combine(Path.GetDirectoryName(GetType(RenameFromInternetTests).Assembly.Location), "webrename.py")
         Service = Process.Start(New ProcessStartInfo("python3", String.Format("""{0}"" ""{1}"" {2}", script, catalogue, url.Port)) With {.UseShellExecute = False})
         For i As Integer = 1 To 50
             Try
