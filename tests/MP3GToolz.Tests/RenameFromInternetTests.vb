@@ -50,9 +50,10 @@ Public Class RenameFromInternetTests
         Next
         Dim options As New ConfigOptions.ToolzOptions
         options.LoadOptions()
-        Dim format As String = options.NamingFormat, bins As Boolean = options.RenameBins
+        Dim format As String = options.NamingFormat, bins As Boolean = options.RenameBins, cueText As Boolean = options.AutoCreateCueText
         options.NamingFormat = "DISC-TRACK ARTIST - TITLE"
         options.RenameBins = renameBins
+        options.AutoCreateCueText = False ' its header names the entry assembly, which a test host lacks
         options.SaveOptions()
         Try
             Dim actions As New ToolzActions(AddressOf Status)
@@ -60,6 +61,7 @@ Public Class RenameFromInternetTests
         Finally
             options.NamingFormat = format
             options.RenameBins = bins
+            options.AutoCreateCueText = cueText
             options.SaveOptions()
         End Try
         Return songs
