@@ -4,21 +4,27 @@ Imports Xunit
 
 ' Rename Files from Internet and the bin renames of Bin To Audio+G, through ToolzActions.ProcessAction
 ' as the main form calls it, with the lookup service (stubs/WebRename) started on the port of the
-' WebRenameUrl setting (App.config) and answering from a catalogue made here.
+' WebRenameUrl setting and answering from a catalogue made here. The settings come from the .config of
+' the running program; the test host has its own, so the actions run in a domain that reads this
+' project's App.config.
 Public Class RenameFromInternetTests
     Implements IDisposable
 
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "rename-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Service As Process
-    Private ReadOnly Reports As New List(Of String)
+    Private ReadOnly Program As AppDomain
+    Private ReadOnly Actions As ActionRunner
 
     Public Sub New()
         Directory.CreateDirectory(Folder)
         Dim catalogue As String = Path.Combine(Folder, "catalogue.txt")
         File.WriteAllText(catalogue, "SC8101-05" & vbTab & "AC/DC" & vbTab & "Back In Black" & vbTab & "SC01" & vbTab & "5" & vbLf &
                                      "abba waterloo" & vbTab & "ABBA" & vbTab & "Waterloo" & vbTab & "SC02" & vbTab & "12" & vbLf)
-        Dim url As New Uri(Configuration.ConfigurationManager.AppSettings("WebRenameUrl"))
-        Dim script As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "webrename.py")
+        Dim tests As String = GetType(ActionRunner).Assembly.Location
+        Program = AppDomain.CreateDomain("program", Nothing, New AppDomainSetup With {.ApplicationBase = Path.GetDirectoryName(tests), .ConfigurationFile = tests & ".config"})
+        Actions = CType(Program.CreateInstanceAndUnwrap(GetType(ActionRunner).Assembly.FullName, GetType(ActionRunner).FullName), ActionRunner)
+        Dim url As New Uri(Actions.Setting("WebRenameUrl"))
+        Dim script As String = Path.Combine(Path.GetDirectoryName(tests), "webrename.py")
         Service = Process.Start(New ProcessStartInfo("python3", String.Format("""{0}"" ""{1}"" {2}", script, catalogue, url.Port)) With {.UseShellExecute = False})
         For i As Integer = 1 To 50
             Try
@@ -32,56 +38,77 @@ Public Class RenameFromInternetTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        AppDomain.Unload(Program)
         Service.Kill()
         Service.Dispose()
         Directory.Delete(Folder, True)
     End Sub
 
-    Private Sub Status(ByVal filePercent As Integer, ByVal totalPercent As Integer, ByVal operation As String, ByVal elapsedTime As String, ByRef cancelFlag As Boolean)
-        Reports.Add(operation)
-    End Sub
+    ' Runs an action in the program's domain with the given options; returns the reports.
+    Public Class ActionRunner
+        Inherits MarshalByRefObject
+        Private ReadOnly Reports As New List(Of String)
+
+        Public Function Setting(ByVal key As String) As String
+            Return Configuration.ConfigurationManager.AppSettings(key)
+        End Function
+
+        Private Sub Status(ByVal filePercent As Integer, ByVal totalPercent As Integer, ByVal operation As String, ByVal elapsedTime As String, ByRef cancelFlag As Boolean)
+            Reports.Add(operation)
+        End Sub
+
+        Public Function Run(ByVal action As ToolzActions.defAction, ByVal folder As String, ByVal renameBins As Boolean) As String()
+            Dim options As New ConfigOptions.ToolzOptions
+            options.LoadOptions()
+            Dim format As String = options.NamingFormat, bins As Boolean = options.RenameBins, cueText As Boolean = options.AutoCreateCueText
+            options.NamingFormat = "DISC-TRACK ARTIST - TITLE"
+            options.RenameBins = renameBins
+            options.AutoCreateCueText = False ' its header names the entry assembly, which this domain lacks
+            options.SaveOptions()
+            Try
+                Reports.Clear()
+                Dim actions As New ToolzActions(AddressOf Status)
+                actions.ProcessAction(action, folder)
+            Finally
+                options.NamingFormat = format
+                options.RenameBins = bins
+                options.AutoCreateCueText = cueText
+                options.SaveOptions()
+            End Try
+            Return Reports.ToArray()
+        End Function
+    End Class
 
     ' Makes a folder of files (a .bin gets one second of silent 2448-byte blocks) and runs the action on it.
-    Private Function Run(ByVal action As ToolzActions.defAction, ByVal renameBins As Boolean, ByVal ParamArray files As String()) As String
+    Private Function Run(ByVal action As ToolzActions.defAction, ByVal renameBins As Boolean, ByRef reports As String(), ByVal ParamArray files As String()) As String
         Dim songs As String = Path.Combine(Folder, Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(songs)
         For Each name As String In files
             File.WriteAllBytes(Path.Combine(songs, name), New Byte(If(name.EndsWith(".bin"), 2448 * 75, 0) - 1) {})
         Next
-        Dim options As New ConfigOptions.ToolzOptions
-        options.LoadOptions()
-        Dim format As String = options.NamingFormat, bins As Boolean = options.RenameBins
-        options.NamingFormat = "DISC-TRACK ARTIST - TITLE"
-        options.RenameBins = renameBins
-        options.SaveOptions()
-        Try
-            Dim actions As New ToolzActions(AddressOf Status)
-            actions.ProcessAction(action, songs)
-        Finally
-            options.NamingFormat = format
-            options.RenameBins = bins
-            options.SaveOptions()
-        End Try
+        reports = Actions.Run(action, songs, renameBins)
         Return songs
     End Function
 
     <Fact>
     Public Sub RenameFilesFromInternetRenamesTheZipsTheServiceKnowsByTheNamingFormat()
-        Dim songs As String = Run(ToolzActions.defAction.Rename_Files_From_Internet, True, "SC8101-05.zip", "abba waterloo.zip", "unknown song.zip")
+        Dim reports As String() = Nothing
+        Dim songs As String = Run(ToolzActions.defAction.Rename_Files_From_Internet, True, reports, "SC8101-05.zip", "abba waterloo.zip", "unknown song.zip")
         Dim names As String() = Directory.GetFiles(songs, "*.zip").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray()
         Assert.Equal({"SC01-05 AC-DC - Back In Black.zip", "SC02-12 ABBA - Waterloo.zip", "unknown song.zip"}, names)
         Assert.Equal({"Renamed To: SC01-05 AC-DC - Back In Black.zip", "Renamed To: SC02-12 ABBA - Waterloo.zip"},
-                     Reports.Where(Function(r) r.StartsWith("Renamed To:")).OrderBy(Function(r) r).ToArray())
+                     reports.Where(Function(r) r.StartsWith("Renamed To:")).OrderBy(Function(r) r).ToArray())
     End Sub
 
     ' The rename needs IsOnline (the wininet stand-in) to find this machine's network connection.
     <Fact>
     Public Sub BinToAudioGRenamesTheBinFromTheServiceOnlyWithRenameBins()
-        Dim songs As String = Run(ToolzActions.defAction.Bin_To_AudioG, True, "SC8101-05.bin")
+        Dim reports As String() = Nothing
+        Dim songs As String = Run(ToolzActions.defAction.Bin_To_AudioG, True, reports, "SC8101-05.bin")
         Assert.True(File.Exists(Path.Combine(songs, "SC01-05 AC-DC - Back In Black.cdg")))
         Assert.False(File.Exists(Path.Combine(songs, "SC8101-05.cdg")))
 
-        songs = Run(ToolzActions.defAction.Bin_To_AudioG, False, "SC8101-05.bin")
+        songs = Run(ToolzActions.defAction.Bin_To_AudioG, False, reports, "SC8101-05.bin")
         Assert.True(File.Exists(Path.Combine(songs, "SC8101-05.cdg")))
         Assert.False(File.Exists(Path.Combine(songs, "SC01-05 AC-DC - Back In Black.cdg")))
     End Sub
