@@ -50,6 +50,8 @@ namespace OrmLib
             FileStream fs = new FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite);
 			StreamReader sr = new StreamReader(fs);
 			string content = sr.ReadToEnd();
+			sr.Close();
+			fs.Close();
 
 			// An entry is read only if it ends with \r\n, so a last line without a trailing
 			// newline is skipped. The key is the text before the first '=' and the value is the
