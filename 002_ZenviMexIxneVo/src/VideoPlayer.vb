@@ -468,7 +468,7 @@ Public Class VideoPlayer
             basicAudio = Nothing
 
             ' Release and zero DirectShow interfaces
-            If Not (graphBuilder Is Nothing) Then Marshal.ReleaseComObject(graphBuilder)
+            If Not (graphBuilder Is Nothing) AndAlso Marshal.IsComObject(graphBuilder) Then Marshal.ReleaseComObject(graphBuilder)
             graphBuilder = Nothing
 
             ' No current media state

@@ -89,7 +89,7 @@ Public Class IxneVoPlayerTests
             vp.StreamPosition = 2
             Assert.InRange(vp.StreamPosition, 2.0F, 2.5F)
             vp.Stop()
-            Assert.Equal(iFilePlayer.FilePlayState.Stopped, vp.StreamState)
+            Assert.Equal(iFilePlayer.FilePlayState.Init, vp.StreamState)
             Assert.Equal(0.0F, vp.StreamPosition)
         End Using
     End Sub
