@@ -5,6 +5,7 @@ Imports Xunit
 ' Rename Files from Internet and the bin renames of Bin To Audio+G, through ToolzActions.ProcessAction
 ' as the main form calls it, with the lookup service (stubs/WebRename) started on the port of the
 ' WebRenameUrl setting (App.config) and answering from a catalogue made here.
+<Collection("Settings store")>
 Public Class RenameFromInternetTests
     Implements IDisposable
 
