@@ -5,6 +5,8 @@ Imports System.Web.UI.WebControls
 Imports Xunit
 Imports ZenviMex.AppBlocks.Web
 
+' An HttpContext puts System.Web's configuration system in the process's, under the tests reading settings.
+<Collection("Settings store")>
 Public Class AppBlocksWebTests
 
     Private Shared Function RequestFor(ByVal query As String) As HttpRequest
