@@ -242,7 +242,8 @@ Public Class BinToWav
         _GraphicsFilename = strFind & FileT & ".cdg"
         _AudioFilename = strFind & FileT & ".wav"
         Bin2Wav(_BinFilename, _GraphicsFilename, _AudioFilename)
-        If _DeleteOldFiles Then
+        ' A cancelled split keeps the image.
+        If _DeleteOldFiles And Not _CancelFlag Then
             ' Errors while deleting the image are ignored.
             Try
                 System.IO.File.SetAttributes(_BinFilename, IO.FileAttributes.Normal)

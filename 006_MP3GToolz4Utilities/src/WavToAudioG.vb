@@ -162,8 +162,8 @@ Public Class WavToAudioG
     End Sub
 
     ''' <summary>
-    ''' The WAV is deleted afterwards whether encoding finished, was cancelled or never ran.
-    ''' Errors from the delete are swallowed.
+    ''' The WAV is deleted afterwards whether encoding finished or never ran; a cancel keeps it,
+    ''' as it may hold the only copy of the audio. Errors from the delete are swallowed.
     ''' </summary>
     Private Sub ConvertFile(ByVal filename As String, ByVal formHandle As Integer)
         If filename Is Nothing Then Exit Sub
@@ -171,6 +171,7 @@ Public Class WavToAudioG
         If File.Exists(filename) Then
             EncodeFile(filename, formHandle)
         End If
+        If _CancelFlag Then Exit Sub
 
         Try
             ' Read-only is cleared first because File.Delete throws on read-only files. The
