@@ -153,12 +153,16 @@ Public Class AudioToBin
         br.Close()
         fs.Close()
         fs2.Close()
-        ' Sources are deleted only when the image length is a whole number of 2448-byte blocks
-        ' and the job was not cancelled. For example, 24480 bytes gives 10. Invariant culture
-        ' keeps the decimal separator a dot.
+        ' A cancelled image is removed and the sources kept, so the job can be run again.
+        If _CancelFlag Then
+            File.Delete(_BinFilename)
+            Exit Sub
+        End If
+        ' Sources are deleted only when the image length is a whole number of 2448-byte blocks.
+        ' For example, 24480 bytes gives 10. Invariant culture keeps the decimal separator a dot.
         Dim d As Double = CDbl(FileLen(_BinFilename)) / CDbl(LoopMax + LoopMaxCDG)
         If InStr(d.ToString(System.Globalization.CultureInfo.InvariantCulture), ".") = 0 Then
-            If _DeleteOldFiles And Not _CancelFlag Then
+            If _DeleteOldFiles Then
                 ' Errors while deleting are ignored.
                 Try
                     If File.GetAttributes(filename) = FileAttributes.ReadOnly Then File.SetAttributes(filename, IO.FileAttributes.Normal)

@@ -242,8 +242,12 @@ Public Class BinToWav
         _GraphicsFilename = strFind & FileT & ".cdg"
         _AudioFilename = strFind & FileT & ".wav"
         Bin2Wav(_BinFilename, _GraphicsFilename, _AudioFilename)
-        ' A cancelled split keeps the image.
-        If _DeleteOldFiles And Not _CancelFlag Then
+        ' A cancelled split keeps the image and removes the part of the .cdg written.
+        If _CancelFlag Then
+            File.Delete(_GraphicsFilename)
+            Exit Sub
+        End If
+        If _DeleteOldFiles Then
             ' Errors while deleting the image are ignored.
             Try
                 System.IO.File.SetAttributes(_BinFilename, IO.FileAttributes.Normal)

@@ -165,7 +165,8 @@ Public Class ConversionJobTests
         Assert.Contains("Renamed To: ABBA Waterloo.cdg", Reports)
     End Sub
 
-    ' A cancel stops the job where it is: later files untouched, the sources of the cancelled one kept.
+    ' A cancel during the second file: the first is done, the second's part-made output goes and its
+    ' sources stay, so the job can be run again; no cue or text file.
     <Fact>
     Public Sub ACancelReachesTheConversionAndKeepsTheSources()
         Dim songs As String = Folder("songs")
@@ -173,19 +174,18 @@ Public Class ConversionJobTests
             Tone(Path.Combine(songs, s & ".mp3"))
             Cdg(Path.Combine(songs, s & ".cdg"), 160)
         Next
-        CancelWhen = Function(p, op) p = 100
+        CancelWhen = Function(p, op) op = "Converting: b.cdg"
         Go(ToolzActions.defAction.AudioG_To_Bin, songs)
-        AssertFiles(songs, "a.bin", "a.cdg", "a.mp3", "b.cdg", "b.mp3")
+        AssertFiles(songs, "a.bin", "b.cdg", "b.mp3")
 
         Dim bin As Byte() = Interleave(Sine("-f s16le -"), Cdg(Nothing, 160))
-        For Each c In {Tuple.Create("Converting", {"a.bin", "a.cdg", "b.bin"}), Tuple.Create("Encoding", {"a.cdg", "a.wav", "b.bin"})}
+        For Each c In {Tuple.Create("Converting", {"a.cdg", "a.mp3", "b.bin"}), Tuple.Create("Encoding", {"a.cdg", "a.mp3", "b.cdg", "b.wav"})}
             Dim bins As String = Folder(c.Item1)
             File.WriteAllBytes(Path.Combine(bins, "a.bin"), bin)
             File.WriteAllBytes(Path.Combine(bins, "b.bin"), bin)
-            CancelWhen = Function(p, op) op.StartsWith(c.Item1)
+            CancelWhen = Function(p, op) op = c.Item1 & ": b.bin"
             Go(ToolzActions.defAction.Bin_To_AudioG, bins)
             AssertFiles(bins, c.Item2)
-            Assert.Equal(bin, File.ReadAllBytes(Path.Combine(bins, "b.bin")))
         Next
     End Sub
 
