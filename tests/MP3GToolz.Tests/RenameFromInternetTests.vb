@@ -4,7 +4,9 @@ Imports Xunit
 
 ' Rename Files from Internet and the bin renames of Bin To Audio+G, through ToolzActions.ProcessAction
 ' as the main form calls it, with the lookup service (stubs/WebRename) started on the port of the
-' WebRenameUrl setting (App.config) and answering from a catalogue made here.
+' WebRenameUrl setting (App.config) and answering from a catalogue made here. In the settings store's
+' collection, so no other test points the store elsewhere meanwhile.
+<Collection("Settings store")>
 Public Class RenameFromInternetTests
     Implements IDisposable
 
