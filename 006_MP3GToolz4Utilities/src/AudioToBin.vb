@@ -153,6 +153,11 @@ Public Class AudioToBin
         br.Close()
         fs.Close()
         fs2.Close()
+        ' A cancelled image is removed and the sources kept, so the job can be run again.
+        If _CancelFlag Then
+            File.Delete(_BinFilename)
+            Exit Sub
+        End If
         ' Sources are deleted only when the image length is a whole number of 2448-byte blocks.
         ' For example, 24480 bytes gives 10. Invariant culture keeps the decimal separator a dot.
         Dim d As Double = CDbl(FileLen(_BinFilename)) / CDbl(LoopMax + LoopMaxCDG)

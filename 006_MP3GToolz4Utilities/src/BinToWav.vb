@@ -242,6 +242,11 @@ Public Class BinToWav
         _GraphicsFilename = strFind & FileT & ".cdg"
         _AudioFilename = strFind & FileT & ".wav"
         Bin2Wav(_BinFilename, _GraphicsFilename, _AudioFilename)
+        ' A cancelled split keeps the image and removes the part of the .cdg written.
+        If _CancelFlag Then
+            File.Delete(_GraphicsFilename)
+            Exit Sub
+        End If
         If _DeleteOldFiles Then
             ' Errors while deleting the image are ignored.
             Try
