@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports ICSharpCode.SharpZipLib.Zip
 Imports MP3GToolz4.Utilities
@@ -197,9 +196,7 @@ Public Class ConversionJobTests
         File.WriteAllText(Path.Combine(songs, "abba_waterloo.zip"), "z")
         For Each c In {Tuple.Create(Path.Combine(songs, "abba_waterloo.zip"), "Cleanup the Filename", "ABBA Waterloo.zip"),
                        Tuple.Create(songs, "Create Cue/Text File", "songs.cue")}
-            Using f As New Global.MP3GToolz.MP3GToolz
-                GetType(Global.MP3GToolz.MP3GToolz).GetMethod("ProcessCommandLine", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {c.Item1})
-                f.Show()
+            Using f As Global.MP3GToolz.MP3GToolz = ProgramStartTests.Open(c.Item1)
                 Dim list As ListBox = Find(Of ListBox)(f, "ListBox1")
                 Assert.Contains(If(c.Item1 = songs, "Cleanup the Filenames", "Cleanup the Filename"), list.Items.Cast(Of String))
                 list.SelectedItem = c.Item2

@@ -23,9 +23,7 @@ Public MustInherit Class MainFormTest
     End Sub
 
     Protected Sub Start(ByVal target As String)
-        Main = New Global.MP3GToolz.MP3GToolz
-        Main.GetType().GetMethod("ProcessCommandLine", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Main, {target})
-        Main.Show()
+        Main = ProgramStartTests.Open(target)
         Application.DoEvents()
     End Sub
 
