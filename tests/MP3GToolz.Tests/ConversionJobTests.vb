@@ -32,14 +32,6 @@ Public Class ConversionJobTests
         Call New ToolzActions(AddressOf Status).ProcessAction(action, folder)
     End Sub
 
-    Private Shared Function Run(ByVal exe As String, ByVal args As String) As Byte()
-        Using p As Process = Process.Start(New ProcessStartInfo(exe, args) With {.UseShellExecute = False, .RedirectStandardOutput = True}), ms As New MemoryStream
-            p.StandardOutput.BaseStream.CopyTo(ms)
-            p.WaitForExit()
-            Return ms.ToArray()
-        End Using
-    End Function
-
     ' 2.01 s of tone: its PCM (output "-f s16le -") or a file; the last 2352-byte block is short.
     Private Shared Function Sine(ByVal output As String) As Byte()
         Return Run("ffmpeg", "-nostdin -v error -y -f lavfi -i sine=frequency=440:duration=2.01 -ac 2 -ar 44100 " & output)

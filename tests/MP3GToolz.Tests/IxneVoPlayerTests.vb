@@ -17,9 +17,7 @@ Public Class IxneVoTempDir
     Public Function Audio(ByVal name As String, ByVal seconds As Double, ByVal toneFrom As Double, ByVal toneTo As Double) As String
         Dim file As String = Path.Combine(Dir, name)
         Dim expr As String = String.Format(Globalization.CultureInfo.InvariantCulture, "aevalsrc=if(between(t\,{0}\,{1})\,0.5*sin(2*PI*440*t)\,0):s=44100:d={2}", toneFrom, toneTo, seconds)
-        Dim p As Process = Process.Start(New ProcessStartInfo("ffmpeg", "-v error -y -f lavfi -i """ & expr & """ -ac 2 """ & file & """") With {.UseShellExecute = False})
-        p.WaitForExit()
-        Assert.Equal(0, p.ExitCode)
+        Run("ffmpeg", "-v error -y -f lavfi -i """ & expr & """ -ac 2 """ & file & """")
         Return file
     End Function
 

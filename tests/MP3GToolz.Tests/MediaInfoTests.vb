@@ -22,10 +22,6 @@ Public Class MediaInfoTests
         Return f.GetType().Name = "MessageBoxForm"
     End Function
 
-    Private Shared Function Find(Of T As Control)(ByVal form As Form, ByVal name As String) As T
-        Return CType(form.Controls.Find(name, True)(0), T)
-    End Function
-
     Private Shared Sub Pump(ByVal ms As Integer)
         Dim until As DateTime = DateTime.Now.AddMilliseconds(ms)
         While DateTime.Now < until
@@ -49,7 +45,7 @@ Public Class MediaInfoTests
         Using t As New IxneVoTempDir, editor As New MediaInfoEditor()
             Dim song As String = t.Audio("song.mp3", 6, 0, 6)
             Dim click As String = Path.Combine(t.Dir, "click.wav")
-            Process.Start(New ProcessStartInfo("ffmpeg", "-v error -f lavfi -i ""aevalsrc=if(lt(mod(t\,0.5)\,0.03)\,sin(2*PI*1000*t)\,0):s=44100:d=12"" -ac 2 """ & click & """") With {.UseShellExecute = False}).WaitForExit()
+            Run("ffmpeg", "-v error -f lavfi -i ""aevalsrc=if(lt(mod(t\,0.5)\,0.03)\,sin(2*PI*1000*t)\,0):s=44100:d=12"" -ac 2 """ & click & """")
             editor.Show()
             Dim tabs As TD.SandDock.DocumentContainer = Find(Of TD.SandDock.DocumentContainer)(editor, "DocumentContainer1")
             Assert.Equal({"Track Info", "Advanced", "Track History"}, tabs.TabPages.Cast(Of TabPage).Select(Function(p) p.Text).ToArray())

@@ -87,8 +87,7 @@ Public MustInherit Class MainFormTest
     Protected Function KaraokeZip(ByVal seconds As Integer) As String
         Dim src As String = Path.Combine(Dir, "src")
         Directory.CreateDirectory(src)
-        Dim p As Process = Process.Start(New ProcessStartInfo("ffmpeg", "-v error -y -f lavfi -i sine=frequency=440:duration=" & seconds & " -ac 2 """ & Path.Combine(src, "Track01.mp3") & """") With {.UseShellExecute = False})
-        p.WaitForExit()
+        Run("ffmpeg", "-v error -y -f lavfi -i sine=frequency=440:duration=" & seconds & " -ac 2 """ & Path.Combine(src, "Track01.mp3") & """")
         IO.File.WriteAllBytes(Path.Combine(src, "Track01.cdg"), New Byte(7200 * seconds - 1) {})
         Dim zip As String = Path.Combine(Dir, "song.zip")
         Call New FastZip().CreateZip(zip, src, False, "")

@@ -23,15 +23,6 @@ Public Class TagReaderTests
         Return target
     End Function
 
-    Private Shared Sub Run(exe As String, args As String)
-        Dim info As New ProcessStartInfo(exe, args) With {.UseShellExecute = False, .RedirectStandardError = True}
-        Using p As Process = Process.Start(info)
-            p.StandardError.ReadToEnd()
-            p.WaitForExit()
-            Assert.Equal(0, p.ExitCode)
-        End Using
-    End Sub
-
     Private Shared Sub AssertFields(t As MusicTag)
         Assert.Equal({"Song", "Singer", "Record", "Pop", "Nice"}, {t.Title, t.Artist, t.Album, t.Genre, t.Comment})
         Assert.Equal({3, 7, 2004}, {t.Duration, t.Track, t.Year})

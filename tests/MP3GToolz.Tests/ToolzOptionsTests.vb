@@ -24,10 +24,6 @@ Public MustInherit Class SettingsStoreTest
         If Directory.Exists(Dir) Then Directory.Delete(Dir, True)
     End Sub
 
-    Protected Shared Function Find(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
-    End Function
-
     Protected Sub Store(ByVal change As Action(Of ToolzOptions))
         Dim o As New ToolzOptions
         o.LoadOptions()
