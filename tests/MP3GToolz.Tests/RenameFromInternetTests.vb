@@ -5,18 +5,17 @@ Imports Xunit
 ' Rename Files from Internet and the bin renames of Bin To Audio+G, through ToolzActions.ProcessAction
 ' as the main form calls it, with the lookup service (stubs/WebRename) started on the port of the
 ' WebRenameUrl setting (App.config) and answering from a catalogue made here.
-<Collection("Settings store")>
 Public Class RenameFromInternetTests
+    Inherits SettingsStoreTest
     Implements IDisposable
 
-    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "rename-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Service As Process
     Private ReadOnly Reports As New List(Of String)
 
     Public Sub New()
         ProgramConfig.Use()
-        Directory.CreateDirectory(Folder)
-        Dim catalogue As String = Path.Combine(Folder, "catalogue.txt")
+        Directory.CreateDirectory(Dir)
+        Dim catalogue As String = Path.Combine(Dir, "catalogue.txt")
         File.WriteAllText(catalogue, "SC8101-05" & vbTab & "AC/DC" & vbTab & "Back In Black" & vbTab & "SC01" & vbTab & "5" & vbLf &
                                      "abba waterloo" & vbTab & "ABBA" & vbTab & "Waterloo" & vbTab & "SC02" & vbTab & "12" & vbLf)
         Dim url As New Uri(Configuration.ConfigurationManager.AppSettings("WebRenameUrl"))
@@ -33,10 +32,10 @@ Public Class RenameFromInternetTests
         Next
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overloads Sub Dispose() Implements IDisposable.Dispose
         Service.Kill()
         Service.Dispose()
-        Directory.Delete(Folder, True)
+        MyBase.Dispose()
     End Sub
 
     Private Sub Status(ByVal filePercent As Integer, ByVal totalPercent As Integer, ByVal operation As String, ByVal elapsedTime As String, ByRef cancelFlag As Boolean)
@@ -45,25 +44,16 @@ Public Class RenameFromInternetTests
 
     ' Makes a folder of files (a .bin gets one second of silent 2448-byte blocks) and runs the action on it.
     Private Function Run(ByVal action As ToolzActions.defAction, ByVal renameBins As Boolean, ByVal ParamArray files As String()) As String
-        Dim songs As String = Path.Combine(Folder, Guid.NewGuid().ToString("N"))
+        Dim songs As String = Path.Combine(Dir, Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(songs)
         For Each name As String In files
             File.WriteAllBytes(Path.Combine(songs, name), New Byte(If(name.EndsWith(".bin"), 2448 * 75, 0) - 1) {})
         Next
-        Dim options As New ConfigOptions.ToolzOptions
-        options.LoadOptions()
-        Dim format As String = options.NamingFormat, bins As Boolean = options.RenameBins
-        options.NamingFormat = "DISC-TRACK ARTIST - TITLE"
-        options.RenameBins = renameBins
-        options.SaveOptions()
-        Try
-            Dim actions As New ToolzActions(AddressOf Status)
-            actions.ProcessAction(action, songs)
-        Finally
-            options.NamingFormat = format
-            options.RenameBins = bins
-            options.SaveOptions()
-        End Try
+        Store(Sub(o)
+                  o.NamingFormat = "DISC-TRACK ARTIST - TITLE"
+                  o.RenameBins = renameBins
+              End Sub)
+        Call New ToolzActions(AddressOf Status).ProcessAction(action, songs)
         Return songs
     End Function
 
