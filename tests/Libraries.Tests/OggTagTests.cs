@@ -20,7 +20,7 @@ public class OggTagTests : IDisposable {
     string MakeOgg() {
         string wav = Path.Combine(dir, "t.wav"), ogg = Path.Combine(dir, "t.ogg");
         Assert.Equal(0, Run("ffmpeg", $"-v quiet -f lavfi -i sine=frequency=440:duration=3 -ac 2 \"{wav}\""));
-        Assert.Equal(0, Run("oggenc", $"-Q -t Song -a Singer -l Record -G Pop -N 7 -d 2004 -c comment=Nice -o \"{ogg}\" \"{wav}\""));
+        Assert.Equal(0, Run("oggenc", $"-Q --managed -b 64 -m 64 -M 64 -t Song -a Singer -l Record -G Pop -N 7 -d 2004 -c comment=Nice -o \"{ogg}\" \"{wav}\""));
         return ogg;
     }
 
@@ -32,6 +32,8 @@ public class OggTagTests : IDisposable {
             new[] { tag.Title, tag.Artist, tag.Album, tag.Genre, tag.Track, tag.Year, tag.Comment });
         Assert.Equal(3.0, tag.Duration, 1);
         Assert.Equal(2, tag.Channels);
+        Assert.Equal(64000, tag.Bitrate);
+        Assert.False(tag.VBR);
     }
 
     [Fact]

@@ -20,6 +20,7 @@ namespace SimpleOggTag_dotnet {
             this.m_intChannels = f.Properties.AudioChannels;
             // The identification header follows the 28-byte first page header: maximum, nominal
             // and minimum bitrate at file offsets 44, 48 and 52.
+            f.Mode = TagLib.File.AccessMode.Read;
             f.Seek(44);
             TagLib.ByteVector b = f.ReadBlock(12);
             this.m_lngBitrate = b.Mid(4, 4).ToInt(false);
