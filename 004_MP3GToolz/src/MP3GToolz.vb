@@ -579,7 +579,9 @@ Public Class MP3GToolz
             Case "Cleanup the Filenames"
                 Utility.ProcessAction(ToolzActions.defAction.Cleanup_Filenames, CStr(lPath.Tag))
             Case "Play Audio+G"
+                ' PlayAudioG closes out the status itself before the player panel is shown.
                 PlayAudioG()
+                Exit Sub
             Case "Create Cue/Text File"
                 Utility.ProcessAction(ToolzActions.defAction.Create_Cue_And_Text_Files, CStr(lPath.Tag))
             Case "Rename Files from Internet"

@@ -194,17 +194,17 @@ Public Class Options
 		Try
 			Dim clsRoot As Microsoft.Win32.RegistryKey = Registry.ClassesRoot
 
-			' DeleteSubKeyTree throws when a key is absent, so the first absent key ends this
-			' block. The current entry is deleted in its own block so it does not depend on these.
-			clsRoot.DeleteSubKeyTree("Folder\\shell\\Bin2Mp3G")
-			clsRoot.DeleteSubKeyTree("Folder\\shell\\Bin2Zip")
-			clsRoot.DeleteSubKeyTree("Folder\\shell\\CreateCue")
-			clsRoot.DeleteSubKeyTree("Folder\\shell\\Mp3G2Bin")
-			clsRoot.DeleteSubKeyTree("Folder\\shell\\Mp3G2Zip")
-			clsRoot.DeleteSubKeyTree("Folder\\shell\\Mp3GUnzipFolder")
-			clsRoot.DeleteSubKeyTree("Folder\\shell\\Zip2Bin")
-			clsRoot.DeleteSubKeyTree("Folder\\shell\\ZipRename")
-			clsRoot.DeleteSubKeyTree("Folder\\shell\MP3+G Toolz .NET")
+			' An absent key is passed over, so each old entry is removed whatever else is missing. The
+			' current entry is deleted in its own block so it does not depend on these.
+			clsRoot.DeleteSubKeyTree("Folder\\shell\\Bin2Mp3G", False)
+			clsRoot.DeleteSubKeyTree("Folder\\shell\\Bin2Zip", False)
+			clsRoot.DeleteSubKeyTree("Folder\\shell\\CreateCue", False)
+			clsRoot.DeleteSubKeyTree("Folder\\shell\\Mp3G2Bin", False)
+			clsRoot.DeleteSubKeyTree("Folder\\shell\\Mp3G2Zip", False)
+			clsRoot.DeleteSubKeyTree("Folder\\shell\\Mp3GUnzipFolder", False)
+			clsRoot.DeleteSubKeyTree("Folder\\shell\\Zip2Bin", False)
+			clsRoot.DeleteSubKeyTree("Folder\\shell\\ZipRename", False)
+			clsRoot.DeleteSubKeyTree("Folder\\shell\MP3+G Toolz .NET", False)
 
 			clsRoot.Close()
 		Catch ex As Exception

@@ -38,7 +38,8 @@ Public Class fQuickHelp
         ' fired yet.
         Panel2_Resize(sender, e)
 
-        wb1.Navigate("mk:@MSITStore:C:\Documents%20and%20Settings\SampleUser\My%20Documents\Visual%20Studio%20Projects\MP3+G%20Toolz%20.NET%204\bin\MP3GToolz.chm::/Converting%20Zip%20or%20Audio+G%20files.html")
+        Dim F As New ZenviMex.AppBlocks.WindowsForms.File
+        wb1.Navigate("mk:@MSITStore:" & F.FixPath(F.GetPath(Application.ExecutablePath)) & "MP3GToolz.chm::/Converting%20Zip%20or%20Audio+G%20files.html")
 
     End Sub
 

@@ -305,17 +305,16 @@ Public Class ToolzActions
         Try
             rk = Microsoft.Win32.Registry.ClassesRoot
 
-            ' DeleteSubKeyTree throws when a key is absent, so the first missing entry ends this
-            ' block and skips the rest of it.
-            rk.DeleteSubKeyTree("Folder\\shell\\Bin2Mp3G")
-            rk.DeleteSubKeyTree("Folder\\shell\\Bin2Zip")
-            rk.DeleteSubKeyTree("Folder\\shell\\CreateCue")
-            rk.DeleteSubKeyTree("Folder\\shell\\Mp3G2Bin")
-            rk.DeleteSubKeyTree("Folder\\shell\\Mp3G2Zip")
-            rk.DeleteSubKeyTree("Folder\\shell\\Mp3GUnzipFolder")
-            rk.DeleteSubKeyTree("Folder\\shell\\Zip2Bin")
-            rk.DeleteSubKeyTree("Folder\\shell\\ZipRename")
-            rk.DeleteSubKeyTree("Folder\\shell\MP3+G Toolz .NET")
+            ' An absent key is passed over, so each old entry is removed whatever else is missing.
+            rk.DeleteSubKeyTree("Folder\\shell\\Bin2Mp3G", False)
+            rk.DeleteSubKeyTree("Folder\\shell\\Bin2Zip", False)
+            rk.DeleteSubKeyTree("Folder\\shell\\CreateCue", False)
+            rk.DeleteSubKeyTree("Folder\\shell\\Mp3G2Bin", False)
+            rk.DeleteSubKeyTree("Folder\\shell\\Mp3G2Zip", False)
+            rk.DeleteSubKeyTree("Folder\\shell\\Mp3GUnzipFolder", False)
+            rk.DeleteSubKeyTree("Folder\\shell\\Zip2Bin", False)
+            rk.DeleteSubKeyTree("Folder\\shell\\ZipRename", False)
+            rk.DeleteSubKeyTree("Folder\\shell\MP3+G Toolz .NET", False)
 
             rk.Close()
 

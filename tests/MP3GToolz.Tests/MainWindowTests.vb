@@ -11,6 +11,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub OptionsOkStoresAndRegistersTheVerbAndItsLinkShowsTheRenameHelp()
         Registry.ClassesRoot.CreateSubKey("Folder\Shell").Close() ' present on every Windows
+        Registry.ClassesRoot.CreateSubKey("Folder\Shell\ZipRename").Close() ' an old entry, with the ones before it absent
         Start(Dir)
         Dim help As String = Nothing, asked As Boolean = False
         EachTick(Function()
@@ -37,6 +38,7 @@ Public Class MainWindowTests
         Using command As RegistryKey = Registry.ClassesRoot.OpenSubKey(Verb & "\command")
             Assert.Equal("""" & Path.GetDirectoryName(Environment.GetCommandLineArgs(0)) & "/MP3GToolz.exe"" /Folder ""%l""", command.GetValue(""))
         End Using
+        Assert.Null(Registry.ClassesRoot.OpenSubKey("Folder\Shell\ZipRename"))
         Registry.ClassesRoot.DeleteSubKeyTree(Verb)
     End Sub
 
@@ -63,6 +65,8 @@ Public Class MainWindowTests
         Start(Dir)
         Ctl(Of Button)("bHelp").PerformClick()
         Assert.Equal(Path.Combine(ProgramDir, "MP3GToolz.chm") & vbTab & "1", IO.File.ReadAllText(record).TrimEnd())
+        Raise(Ctl(Of PictureBox)("pQuickHelp"), "OnClick", EventArgs.Empty)
+        Assert.Equal("mk:@MSITStore:" & Path.Combine(ProgramDir, "MP3GToolz.chm") & "::/Converting%20Zip%20or%20Audio+G%20files.html", CType(OpenForm(Function(f) TypeOf f Is Global.MP3GToolz.fQuickHelp), Global.MP3GToolz.fQuickHelp).wb1.Text)
     End Sub
 
     ' Mono 6.8 (Debian) never hands an address to xdg-open: Process.Start(url) throws Win32Exception

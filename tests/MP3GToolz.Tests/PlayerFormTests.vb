@@ -118,6 +118,7 @@ Public Class PlayerFormTests
         Dim vis As Form = OpenForm(Function(f) f.Text = "CD+G Output Window")
         Assert.True(Ctl(Of Panel)("pPlay").Visible)
         Assert.False(Ctl(Of Panel)("pStatus").Visible)
+        Assert.Single(Ctl(Of ListView)("ListView1").Items.Cast(Of ListViewItem).Where(Function(i) i.SubItems(2).Text = "Operation Complete"))
         Dim time As Label = Ctl(Of Label)("lTime")
         Assert.True(WaitFor(Function() time.Text Like "+00:01 -00:0#  00:05"), time.Text)
         Dim key As TrackBar = Ctl(Of TrackBar)("tbKey"), volume As TrackBar = Ctl(Of TrackBar)("tbVolume")

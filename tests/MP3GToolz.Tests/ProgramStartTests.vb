@@ -22,6 +22,7 @@ Public Class ProgramStartTests
         ' The Windows shell's own key, which the program opens to add its verb.
         Registry.ClassesRoot.CreateSubKey("Folder\Shell").Close()
         Registry.ClassesRoot.DeleteSubKeyTree("Folder\Shell\MP3+G Toolz .NET 4", False)
+        Registry.ClassesRoot.CreateSubKey("Folder\Shell\ZipRename").Close() ' an old entry, with the ones before it absent
         Using f As Global.MP3GToolz.MP3GToolz = Open(Nothing)
             Assert.StartsWith("Welcome to MP3+G Toolz .NET 4.", f.lDesc.Text)
             Assert.True(f.lDesc.Visible)
@@ -31,6 +32,7 @@ Public Class ProgramStartTests
         Using verb As RegistryKey = Registry.ClassesRoot.OpenSubKey("Folder\Shell\MP3+G Toolz .NET 4\command")
             Assert.EndsWith("MP3GToolz.exe"" /Folder ""%l""", CStr(verb.GetValue("")))
         End Using
+        Assert.Null(Registry.ClassesRoot.OpenSubKey("Folder\Shell\ZipRename"))
         ' The program's file carries the name, version and copyright that its window, log and files show.
         Dim program As New VersionResource With {.AssemblyName = GetType(Global.MP3GToolz.MP3GToolz).Assembly.Location}
         program.Refresh()
