@@ -537,16 +537,16 @@ Public Class DataManager
  End Function
 
  '##########################################################
- Public Function GetAudioPlayFromDataSet(ByVal PlayDate As DateTime) As AudioPlay
+ Public Function GetAudioPlayFromDataSet(ByVal AudioID As Integer, ByVal PlayDate As DateTime) As AudioPlay
   Dim row As DataRow = Nothing
   Dim itRow As DataRow
   For Each itRow In DataSet.Tables("AudioPlay").Rows
    Dim itPlayDate As DateTime
    itPlayDate = itRow("PlayDate")
    ' Both sides use the default DateTime string form, which drops fractions of a second. Two
-   ' times that differ only in milliseconds therefore match. Only PlayDate is compared and
-   ' AudioID is ignored, so the first row in table order with that time wins.
-   If itPlayDate.ToString = PlayDate.ToString Then
+   ' times that differ only in milliseconds therefore match. Both halves of the key, AudioID and
+   ' PlayDate, are compared.
+   If itRow("AudioID") = AudioID AndAlso itPlayDate.ToString = PlayDate.ToString Then
     row = itRow
     Exit For
    End If

@@ -40,6 +40,16 @@ Public Class DataLayerTests
     End Sub
 
     <Fact>
+    Public Sub GetAudioPlayFromDataSetFindsThePlayByTrackAndTime()
+        Dim manager As New DataManager("")
+        Dim played As Date = #1/2/2026 10:00:00 PM#
+        manager.NewAudioPlay(1).PlayDate = played
+        manager.NewAudioPlay(2).PlayDate = played
+        Assert.Equal(2, manager.GetAudioPlayFromDataSet(2, played).AudioID)
+        Assert.Null(manager.GetAudioPlayFromDataSet(3, played))
+    End Sub
+
+    <Fact>
     Public Sub CollectionFindsFiltersAndSorts()
         Dim manager As New DataManager("")
         Dim titles() As String = {"Beta", "Alpha", "Gamma"}
