@@ -76,24 +76,28 @@ Public Class IISManager
             Dim booRes As Boolean = True
             Dim strPath As String = "IIS://" & m_ServerName & "/W3SVC/" & m_IISWebNumber.ToString
             Dim dirWeb As DirectoryEntry = New DirectoryEntry(strPath)
-            Dim dirAppRoot As DirectoryEntry = dirWeb.Children.Find("Root", "IIsWebVirtualDir")
+            Dim dirAppRoot As DirectoryEntry
             Dim dirVirtual As DirectoryEntry
-            dirVirtual = dirAppRoot.Children.Add(name, "IIsWebVirtualDir")
-
-            dirVirtual.Properties("AccessRead").Add(True)
-            dirVirtual.Properties("Path").Insert(0, m_LocalPath)
-            If isIsolated Then
-                dirVirtual.Invoke("AppCreate", New Object() {True})
-            End If
-            dirVirtual.CommitChanges()
-            dirAppRoot.CommitChanges()
-            dirWeb.CommitChanges()
 
             Try
+                dirAppRoot = dirWeb.Children.Find("Root", "IIsWebVirtualDir")
+                dirVirtual = dirAppRoot.Children.Add(name, "IIsWebVirtualDir")
 
+                dirVirtual.Properties("AccessRead").Add(True)
+                dirVirtual.Properties("Path").Insert(0, m_LocalPath)
+                If isIsolated Then
+                    dirVirtual.Invoke("AppCreate", New Object() {True})
+                End If
+                dirVirtual.CommitChanges()
+                dirAppRoot.CommitChanges()
+                dirWeb.CommitChanges()
             Catch ex As Exception
                 booRes = False
                 Throw ex
+            Finally
+                If Not dirVirtual Is Nothing Then dirVirtual.Dispose()
+                If Not dirAppRoot Is Nothing Then dirAppRoot.Dispose()
+                dirWeb.Dispose()
             End Try
 
             Return booRes
@@ -213,7 +217,8 @@ Public Class IISManager
                 dirWebSite = dirWeb.Children.Find(i.ToString, "IISWebServer")
                 Websites = Websites & i.ToString & " - " & GetSingleValueProperty(dirWebSite, "ServerComment") & vbCrLf
             Catch ex As Exception
-                Exit For
+                ' a deleted site leaves a gap in the numbers: the later ones are still listed
+                Continue For
             End Try
         Next
         Try
@@ -271,15 +276,16 @@ Public Class IISManager
             Dim dirWebSite As DirectoryEntry
             Try
                 dirWebSite = New DirectoryEntry(strPath & "/" & i.ToString)
-                If InStr(GetSingleValueProperty(dirWebSite, "ServerComment"), envName & Replace(m_DomainName, ".", "_")) Then
+                If GetSingleValueProperty(dirWebSite, "ServerComment") = envName & Replace(m_DomainName, ".", "_") Then
                     m_IISWebNumber = i
                     Exit For
                 End If
+            Catch ex As Exception
+                MsgBox(i.ToString & " " & strPath & i.ToString & "/" & vbCrLf & ex.ToString)
+            Finally
                 dirWebSite.Close()
                 dirWebSite.Dispose()
                 dirWebSite = Nothing
-            Catch ex As Exception
-                MsgBox(i.ToString & " " & strPath & i.ToString & "/" & vbCrLf & ex.ToString)
             End Try
 
         Next

@@ -61,4 +61,17 @@ Public Class AppBlocksWebTests
         Assert.Equal(True, media.Properties("AccessRead").Value)
     End Sub
 
+    <Fact>
+    Public Sub IISManagerMatchesTheWholeSiteNameAndListsSitesPastAGap()
+        Dim server As String = Guid.NewGuid().ToString("N")
+        Call New IISManager() With {.ServerName = server, .DomainName = "example.com.au"}.CreateWebsite(80, IISManager.defWebMode.Development)
+        Dim com As New IISManager() With {.ServerName = server, .DomainName = "example.com"}
+        Assert.True(com.CreateWebsite(80, IISManager.defWebMode.Development))
+        Assert.Equal(2, com.IISWebNumber)
+        Dim later As DirectoryEntry = New DirectoryEntry("IIS://" & server & "/W3SVC").Children.Add("4", "IISWebServer")
+        later.Properties("ServerComment").Add("www_later_org")
+        later.CommitChanges()
+        Assert.Equal({"1 - dev_example_com_au", "2 - dev_example_com", "4 - www_later_org", ""}, com.ListAllSites())
+    End Sub
+
 End Class
