@@ -644,10 +644,10 @@ Public Class ToolzActions
             ds = WR.Rename(F)
 
             If Not ds Is Nothing Then
-                If Not ds.Tables(0).Rows(0).Item("Artist") Is Nothing Then
-                    If Not ds.Tables(0).Rows(0).Item("Title") Is Nothing Then
-                        If Not ds.Tables(0).Rows(0).Item("DiscNo") Is Nothing Then
-                            If Not ds.Tables(0).Rows(0).Item("TrackNo") Is Nothing Then
+                If Not ds.Tables(0).Rows(0).Item("Artist") Is DBNull.Value Then
+                    If Not ds.Tables(0).Rows(0).Item("Title") Is DBNull.Value Then
+                        If Not ds.Tables(0).Rows(0).Item("DiscNo") Is DBNull.Value Then
+                            If Not ds.Tables(0).Rows(0).Item("TrackNo") Is DBNull.Value Then
                                 NamingFormat = NamingFormat.Replace("DISC", CStr(ds.Tables(0).Rows(0).Item("DiscNo")))
 
                                 '- New rename format code

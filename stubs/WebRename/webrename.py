@@ -2,13 +2,21 @@
 """Stand-in for the rename web service behind 006's WebRename.
 GET <any path>?name=<file name without extension> looks the name up (case-insensitively) in a
 catalogue file, one track a line: file name, artist, title, disc, track, separated by tabs. It
-answers a DataSet as XML: <NewDataSet><Table><Artist/><Title/><DiscNo/><TrackNo/></Table></NewDataSet>,
-or an empty <NewDataSet /> for a name it doesn't know. The catalogue is read on every request.
+answers a DataSet as XML with its schema, as a DataSet web service does:
+<NewDataSet><xs:schema .../><Table><Artist/><Title/><DiscNo/><TrackNo/></Table></NewDataSet>, an empty field
+left out (a null, read back as DBNull), or no Table for a name it doesn't know. The catalogue is read on every request.
 Usage: python3 webrename.py <catalogue file> [port, default 8765]"""
 import sys
 from http.server import BaseHTTPRequestHandler, HTTPServer
 from urllib.parse import urlparse, parse_qs
 from xml.sax.saxutils import escape
+
+FIELDS = ("Artist", "Title", "DiscNo", "TrackNo")
+SCHEMA = ('<xs:schema id="NewDataSet" xmlns:xs="http://www.w3.org/2001/XMLSchema" xmlns:msdata="urn:schemas-microsoft-com:xml-msdata">'
+          '<xs:element name="NewDataSet" msdata:IsDataSet="true"><xs:complexType><xs:choice minOccurs="0" maxOccurs="unbounded">'
+          '<xs:element name="Table"><xs:complexType><xs:sequence>' +
+          "".join('<xs:element name="%s" type="xs:string" minOccurs="0"/>' % k for k in FIELDS) +
+          '</xs:sequence></xs:complexType></xs:element></xs:choice></xs:complexType></xs:element></xs:schema>')
 
 
 class Lookup(BaseHTTPRequestHandler):
@@ -20,9 +28,9 @@ class Lookup(BaseHTTPRequestHandler):
                 fields = line.rstrip("\r\n").split("\t")
                 if len(fields) == 5 and fields[0].lower() == name:
                     table = "<Table>" + "".join("<%s>%s</%s>" % (k, escape(v), k) for k, v in
-                                                zip(("Artist", "Title", "DiscNo", "TrackNo"), fields[1:])) + "</Table>"
+                                                zip(FIELDS, fields[1:]) if v) + "</Table>"
                     break
-        body = ("<NewDataSet>%s</NewDataSet>" % table).encode("utf-8")
+        body = ("<NewDataSet>%s%s</NewDataSet>" % (SCHEMA, table)).encode("utf-8")
         self.send_response(200)
         self.send_header("Content-Type", "text/xml; charset=utf-8")
         self.send_header("Content-Length", str(len(body)))

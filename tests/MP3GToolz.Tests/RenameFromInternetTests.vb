@@ -17,7 +17,8 @@ Public Class RenameFromInternetTests
         Directory.CreateDirectory(Dir)
         Dim catalogue As String = Path.Combine(Dir, "catalogue.txt")
         File.WriteAllText(catalogue, "SC8101-05" & vbTab & "AC/DC" & vbTab & "Back In Black" & vbTab & "SC01" & vbTab & "5" & vbLf &
-                                     "abba waterloo" & vbTab & "ABBA" & vbTab & "Waterloo" & vbTab & "SC02" & vbTab & "12" & vbLf)
+                                     "abba waterloo" & vbTab & "ABBA" & vbTab & "Waterloo" & vbTab & "SC02" & vbTab & "12" & vbLf &
+                                     "SC8101-04" & vbTab & "" & vbTab & "Highway To Hell" & vbTab & "SC01" & vbTab & "4" & vbLf)
         Dim url As New Uri(Configuration.ConfigurationManager.AppSettings("WebRenameUrl"))
         Dim script As String = Path.Combine(Path.GetDirectoryName(GetType(RenameFromInternetTests).Assembly.Location), "webrename.py")
         Service = Process.Start(New ProcessStartInfo("python3", String.Format("""{0}"" ""{1}"" {2}", script, catalogue, url.Port)) With {.UseShellExecute = False})
@@ -59,9 +60,9 @@ Public Class RenameFromInternetTests
 
     <Fact>
     Public Sub RenameFilesFromInternetRenamesTheZipsTheServiceKnowsByTheNamingFormat()
-        Dim songs As String = Run(ToolzActions.defAction.Rename_Files_From_Internet, True, "SC8101-05.zip", "abba waterloo.zip", "unknown song.zip")
+        Dim songs As String = Run(ToolzActions.defAction.Rename_Files_From_Internet, True, "SC8101-04.zip", "SC8101-05.zip", "abba waterloo.zip", "unknown song.zip")
         Dim names As String() = Directory.GetFiles(songs, "*.zip").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray()
-        Assert.Equal({"SC01-05 AC-DC - Back In Black.zip", "SC02-12 ABBA - Waterloo.zip", "unknown song.zip"}, names)
+        Assert.Equal({"SC01-05 AC-DC - Back In Black.zip", "SC02-12 ABBA - Waterloo.zip", "SC8101-04.zip", "unknown song.zip"}, names)
         Assert.Equal({"Renamed To: SC01-05 AC-DC - Back In Black.zip", "Renamed To: SC02-12 ABBA - Waterloo.zip"},
                      Reports.Where(Function(r) r.StartsWith("Renamed To:")).OrderBy(Function(r) r).ToArray())
     End Sub
