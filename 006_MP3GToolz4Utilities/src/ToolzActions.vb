@@ -740,7 +740,7 @@ Public Class ToolzActions
         ' the space and the "Mc", so "Mcdonald" becomes "Mc" + "Donald".
         If sTitle.StartsWith("Mc") Then sTitle = "Mc" + StrConv(F.Substring(F.IndexOf(" ") + 3).Trim, VbStrConv.ProperCase)
 
-        F = sArtist + " " + sTitle
+        If F.IndexOf(" ") <> -1 Then F = sArtist + " " + sTitle
 
         '- Apply lower case to Extension
         F = F.Substring(0, F.Length - 4) + F.Substring(F.Length - 4).ToLower(Globalization.CultureInfo.CurrentCulture)

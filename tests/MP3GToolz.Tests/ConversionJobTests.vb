@@ -150,8 +150,9 @@ Public Class ConversionJobTests
         Dim songs As String = Folder("songs")
         File.WriteAllText(Path.Combine(songs, "abba_waterloo.mp3"), "m")
         File.WriteAllText(Path.Combine(songs, "abba_waterloo.cdg"), "g")
+        File.WriteAllText(Path.Combine(songs, "waterloo.mp3"), "w")
         Go(ToolzActions.defAction.Cleanup_Filenames, songs)
-        AssertFiles(songs, "ABBA Waterloo.cdg", "ABBA Waterloo.mp3")
+        AssertFiles(songs, "ABBA Waterloo.cdg", "ABBA Waterloo.mp3", "Waterloo.mp3")
         Assert.Equal("m", File.ReadAllText(Path.Combine(songs, "ABBA Waterloo.mp3")))
         Assert.Contains("Renamed To: ABBA Waterloo.cdg", Reports)
     End Sub
