@@ -910,10 +910,10 @@ Public Class ToolzActions
                     Me.CDGToBin(Search.SearchResults.Item(I).FullName)
                 Next
 
-                ' The nested call resets _StartTime and _CancelFlag. It also changes the file spec
-                ' to "*.bin" and searches LastOutputFolder again, so its results replace the ones
-                ' from the rip loop.
-                ProcessAction(defAction.Bin_To_AudioG, TOptions.LastOutputFolder)
+                ' The nested call resets _StartTime and _CancelFlag, so it is made only when the rip
+                ' was not cancelled. It also changes the file spec to "*.bin" and searches
+                ' LastOutputFolder again, so its results replace the ones from the rip loop.
+                If Not _CancelFlag Then ProcessAction(defAction.Bin_To_AudioG, TOptions.LastOutputFolder)
 
             Case defAction.CDG_To_Bin
                 TotalFileActions = 1 'Create Bin
@@ -927,8 +927,8 @@ Public Class ToolzActions
 
                 ' Both follow-up actions run in sequence against the rip output folder. Each one
                 ' is a full ProcessAction with its own search.
-                ProcessAction(defAction.Create_Cue_And_Text_Files, TOptions.LastOutputFolder)
-                ProcessAction(defAction.Rename_Files_From_Internet, TOptions.LastOutputFolder)
+                If Not _CancelFlag Then ProcessAction(defAction.Create_Cue_And_Text_Files, TOptions.LastOutputFolder)
+                If Not _CancelFlag Then ProcessAction(defAction.Rename_Files_From_Internet, TOptions.LastOutputFolder)
 
             Case defAction.CDG_To_Zip
                 TotalFileActions = 1 'Create Bin
@@ -940,7 +940,7 @@ Public Class ToolzActions
                     Me.CDGToBin(Search.SearchResults.Item(I).FullName)
                 Next
 
-                ProcessAction(defAction.Bin_To_Zip, TOptions.LastOutputFolder)
+                If Not _CancelFlag Then ProcessAction(defAction.Bin_To_Zip, TOptions.LastOutputFolder)
 
             Case defAction.Cleanup_Filename
                 '1 of 1 file operations

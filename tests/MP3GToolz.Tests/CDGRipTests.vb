@@ -14,6 +14,7 @@ Public Class CDGRipTests
     Private ReadOnly Disc As String = Path.Combine(Dir, "out", "SC99")
     Private ReadOnly Frames As New List(Of Byte())
     Private ReadOnly Reports As New List(Of String)
+    Private CancelAt As String = Nothing
 
     Public Sub New()
         ProgramConfig.Use()
@@ -34,6 +35,7 @@ Public Class CDGRipTests
 
     Private Sub Status(ByVal filePercent As Integer, ByVal totalPercent As Integer, ByVal operation As String, ByVal elapsedTime As String, ByRef cancelFlag As Boolean)
         Reports.Add(filePercent & " " & operation & " " & elapsedTime)
+        If operation = CancelAt Then cancelFlag = True
     End Sub
 
     Private Sub Rip(ByVal action As ToolzActions.defAction)
@@ -59,6 +61,17 @@ Public Class CDGRipTests
             Dim subcode As Byte() = Enumerable.Range(0, frames.Length \ 2448).SelectMany(Function(i) frames.Skip(i * 2448 + 2352).Take(96)).ToArray()
             Assert.Equal(subcode, IO.File.ReadAllBytes(Path.Combine(Disc, "SC99-0" & t & ".cdg")))
             Assert.True(New FileInfo(Path.Combine(Disc, "SC99-0" & t & ".mp3")).Length > 0)
+        Next
+    End Sub
+
+    ' A cancel during the rip ends the job: no follow-up action starts over the output folder.
+    <Fact>
+    Public Sub ACancelDuringTheRipStopsTheFollowUpActions()
+        CancelAt = "Ripping: Track01.cda"
+        For Each action In {ToolzActions.defAction.CDG_To_Bin, ToolzActions.defAction.CDG_To_AudioG, ToolzActions.defAction.CDG_To_Zip}
+            Reports.Clear()
+            Rip(action)
+            Assert.Single(Reports, Function(r) r.StartsWith("-1 "))
         Next
     End Sub
 
