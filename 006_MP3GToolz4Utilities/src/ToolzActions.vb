@@ -171,7 +171,7 @@ Public Class ToolzActions
             Case defAction.Cleanup_Filenames : Search.FileSpec = "*.*"
             Case defAction.Create_Cue_And_Text_Files : Search.FileSpec = "*.*"
             Case defAction.Play_AudioG : Search.FileSpec = "*.cdg"
-            Case defAction.Rename_Files_From_Internet : Search.FileSpec = "*.zip"
+            Case defAction.Rename_Files_From_Internet : Search.FileSpec = "*.*"
 
             Case defAction.Zip_To_AudioG : Search.FileSpec = "*.zip"
             Case defAction.Zip_To_Bin : Search.FileSpec = "*.zip"
@@ -926,9 +926,10 @@ Public Class ToolzActions
                 Next
 
                 ' Both follow-up actions run in sequence against the rip output folder. Each one
-                ' is a full ProcessAction with its own search.
-                If Not _CancelFlag Then ProcessAction(defAction.Create_Cue_And_Text_Files, TOptions.LastOutputFolder)
+                ' is a full ProcessAction with its own search. The bins are renamed first, so the
+                ' cue and text files list them by their new names.
                 If Not _CancelFlag Then ProcessAction(defAction.Rename_Files_From_Internet, TOptions.LastOutputFolder)
+                If Not _CancelFlag Then ProcessAction(defAction.Create_Cue_And_Text_Files, TOptions.LastOutputFolder)
 
             Case defAction.CDG_To_Zip
                 TotalFileActions = 1 'Create Bin

@@ -43,12 +43,12 @@ Public Class RenameFromInternetTests
         Reports.Add(operation)
     End Sub
 
-    ' Makes a folder of files (a .bin gets one second of silent 2448-byte blocks) and runs the action on it.
+    ' Makes a folder of files (a .bin or .cda gets one second of silent 2448-byte blocks) and runs the action on it.
     Private Function Run(ByVal action As ToolzActions.defAction, ByVal renameBins As Boolean, ByVal ParamArray files As String()) As String
         Dim songs As String = Path.Combine(Dir, Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(songs)
         For Each name As String In files
-            File.WriteAllBytes(Path.Combine(songs, name), New Byte(If(name.EndsWith(".bin"), 2448 * 75, 0) - 1) {})
+            File.WriteAllBytes(Path.Combine(songs, name), New Byte(If(name.EndsWith(".bin") Or name.EndsWith(".cda"), 2448 * 75, 0) - 1) {})
         Next
         Store(Sub(o)
                   o.NamingFormat = "DISC-TRACK ARTIST - TITLE"
@@ -77,6 +77,19 @@ Public Class RenameFromInternetTests
         songs = Run(ToolzActions.defAction.Bin_To_AudioG, False, "SC8101-05.bin")
         Assert.True(File.Exists(Path.Combine(songs, "SC8101-05.cdg")))
         Assert.False(File.Exists(Path.Combine(songs, "SC01-05 AC-DC - Back In Black.cdg")))
+    End Sub
+
+    ' CD+G To Bin renames the ripped bins, and its cue file lists them by their new names.
+    <Fact>
+    Public Sub CDGToBinRenamesTheRippedBinsFromTheService()
+        Store(Sub(o)
+                  o.LastDiscNumber = "SC8101"
+                  o.LastOutputFolder = Path.Combine(Dir, "out")
+              End Sub)
+        Run(ToolzActions.defAction.CDG_To_Bin, True, "Track05.cda")
+        Dim disc As String = Path.Combine(Dir, "out", "SC8101")
+        Assert.Equal({"SC01-05 AC-DC - Back In Black.bin", "SC8101.cue", "SC8101.txt"}, Directory.GetFiles(disc).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f, StringComparer.Ordinal))
+        Assert.Contains("""" & Path.Combine(disc, "SC01-05 AC-DC - Back In Black.bin").ToUpper() & """", File.ReadAllText(Path.Combine(disc, "SC8101.cue")))
     End Sub
 
 End Class
