@@ -171,7 +171,7 @@ Public Class ToolzActions
             Case defAction.Cleanup_Filenames : Search.FileSpec = "*.*"
             Case defAction.Create_Cue_And_Text_Files : Search.FileSpec = "*.*"
             Case defAction.Play_AudioG : Search.FileSpec = "*.cdg"
-            Case defAction.Rename_Files_From_Internet : Search.FileSpec = "*.zip"
+            Case defAction.Rename_Files_From_Internet : Search.FileSpec = "*.*"
 
             Case defAction.Zip_To_AudioG : Search.FileSpec = "*.zip"
             Case defAction.Zip_To_Bin : Search.FileSpec = "*.zip"
@@ -643,10 +643,10 @@ Public Class ToolzActions
             ds = WR.Rename(F)
 
             If Not ds Is Nothing Then
-                If Not ds.Tables(0).Rows(0).Item("Artist") Is Nothing Then
-                    If Not ds.Tables(0).Rows(0).Item("Title") Is Nothing Then
-                        If Not ds.Tables(0).Rows(0).Item("DiscNo") Is Nothing Then
-                            If Not ds.Tables(0).Rows(0).Item("TrackNo") Is Nothing Then
+                If Not ds.Tables(0).Rows(0).Item("Artist") Is DBNull.Value Then
+                    If Not ds.Tables(0).Rows(0).Item("Title") Is DBNull.Value Then
+                        If Not ds.Tables(0).Rows(0).Item("DiscNo") Is DBNull.Value Then
+                            If Not ds.Tables(0).Rows(0).Item("TrackNo") Is DBNull.Value Then
                                 NamingFormat = NamingFormat.Replace("DISC", CStr(ds.Tables(0).Rows(0).Item("DiscNo")))
 
                                 '- New rename format code
@@ -739,7 +739,7 @@ Public Class ToolzActions
         ' the space and the "Mc", so "Mcdonald" becomes "Mc" + "Donald".
         If sTitle.StartsWith("Mc") Then sTitle = "Mc" + StrConv(F.Substring(F.IndexOf(" ") + 3).Trim, VbStrConv.ProperCase)
 
-        F = sArtist + " " + sTitle
+        If F.IndexOf(" ") <> -1 Then F = sArtist + " " + sTitle
 
         '- Apply lower case to Extension
         F = F.Substring(0, F.Length - 4) + F.Substring(F.Length - 4).ToLower(Globalization.CultureInfo.CurrentCulture)
@@ -909,10 +909,10 @@ Public Class ToolzActions
                     Me.CDGToBin(Search.SearchResults.Item(I).FullName)
                 Next
 
-                ' The nested call resets _StartTime and _CancelFlag. It also changes the file spec
-                ' to "*.bin" and searches LastOutputFolder again, so its results replace the ones
-                ' from the rip loop.
-                ProcessAction(defAction.Bin_To_AudioG, TOptions.LastOutputFolder)
+                ' The nested call resets _StartTime and _CancelFlag, so it is made only when the rip
+                ' was not cancelled. It also changes the file spec to "*.bin" and searches
+                ' LastOutputFolder again, so its results replace the ones from the rip loop.
+                If Not _CancelFlag Then ProcessAction(defAction.Bin_To_AudioG, TOptions.LastOutputFolder)
 
             Case defAction.CDG_To_Bin
                 TotalFileActions = 1 'Create Bin
@@ -925,9 +925,10 @@ Public Class ToolzActions
                 Next
 
                 ' Both follow-up actions run in sequence against the rip output folder. Each one
-                ' is a full ProcessAction with its own search.
-                ProcessAction(defAction.Create_Cue_And_Text_Files, TOptions.LastOutputFolder)
-                ProcessAction(defAction.Rename_Files_From_Internet, TOptions.LastOutputFolder)
+                ' is a full ProcessAction with its own search. The bins are renamed first, so the
+                ' cue and text files list them by their new names.
+                If Not _CancelFlag Then ProcessAction(defAction.Rename_Files_From_Internet, TOptions.LastOutputFolder)
+                If Not _CancelFlag Then ProcessAction(defAction.Create_Cue_And_Text_Files, TOptions.LastOutputFolder)
 
             Case defAction.CDG_To_Zip
                 TotalFileActions = 1 'Create Bin
@@ -939,7 +940,7 @@ Public Class ToolzActions
                     Me.CDGToBin(Search.SearchResults.Item(I).FullName)
                 Next
 
-                ProcessAction(defAction.Bin_To_Zip, TOptions.LastOutputFolder)
+                If Not _CancelFlag Then ProcessAction(defAction.Bin_To_Zip, TOptions.LastOutputFolder)
 
             Case defAction.Cleanup_Filename
                 '1 of 1 file operations

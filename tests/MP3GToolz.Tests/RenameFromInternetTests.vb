@@ -17,7 +17,8 @@ Public Class RenameFromInternetTests
         Directory.CreateDirectory(Dir)
         Dim catalogue As String = Path.Combine(Dir, "catalogue.txt")
         File.WriteAllText(catalogue, "SC8101-05" & vbTab & "AC/DC" & vbTab & "Back In Black" & vbTab & "SC01" & vbTab & "5" & vbLf &
-                                     "abba waterloo" & vbTab & "ABBA" & vbTab & "Waterloo" & vbTab & "SC02" & vbTab & "12" & vbLf)
+                                     "abba waterloo" & vbTab & "ABBA" & vbTab & "Waterloo" & vbTab & "SC02" & vbTab & "12" & vbLf &
+                                     "SC8101-04" & vbTab & "" & vbTab & "Highway To Hell" & vbTab & "SC01" & vbTab & "4" & vbLf)
         Dim url As New Uri(Configuration.ConfigurationManager.AppSettings("WebRenameUrl"))
         Dim script As String = Path.Combine(Path.GetDirectoryName(GetType(RenameFromInternetTests).Assembly.Location), "webrename.py")
         Service = Process.Start(New ProcessStartInfo("python3", String.Format("""{0}"" ""{1}"" {2}", script, catalogue, url.Port)) With {.UseShellExecute = False})
@@ -42,12 +43,12 @@ Public Class RenameFromInternetTests
         Reports.Add(operation)
     End Sub
 
-    ' Makes a folder of files (a .bin gets one second of silent 2448-byte blocks) and runs the action on it.
+    ' Makes a folder of files (a .bin or .cda gets one second of silent 2448-byte blocks) and runs the action on it.
     Private Function Run(ByVal action As ToolzActions.defAction, ByVal renameBins As Boolean, ByVal ParamArray files As String()) As String
         Dim songs As String = Path.Combine(Dir, Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(songs)
         For Each name As String In files
-            File.WriteAllBytes(Path.Combine(songs, name), New Byte(If(name.EndsWith(".bin"), 2448 * 75, 0) - 1) {})
+            File.WriteAllBytes(Path.Combine(songs, name), New Byte(If(name.EndsWith(".bin") Or name.EndsWith(".cda"), 2448 * 75, 0) - 1) {})
         Next
         Store(Sub(o)
                   o.NamingFormat = "DISC-TRACK ARTIST - TITLE"
@@ -59,9 +60,9 @@ Public Class RenameFromInternetTests
 
     <Fact>
     Public Sub RenameFilesFromInternetRenamesTheZipsTheServiceKnowsByTheNamingFormat()
-        Dim songs As String = Run(ToolzActions.defAction.Rename_Files_From_Internet, True, "SC8101-05.zip", "abba waterloo.zip", "unknown song.zip")
+        Dim songs As String = Run(ToolzActions.defAction.Rename_Files_From_Internet, True, "SC8101-04.zip", "SC8101-05.zip", "abba waterloo.zip", "unknown song.zip")
         Dim names As String() = Directory.GetFiles(songs, "*.zip").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray()
-        Assert.Equal({"SC01-05 AC-DC - Back In Black.zip", "SC02-12 ABBA - Waterloo.zip", "unknown song.zip"}, names)
+        Assert.Equal({"SC01-05 AC-DC - Back In Black.zip", "SC02-12 ABBA - Waterloo.zip", "SC8101-04.zip", "unknown song.zip"}, names)
         Assert.Equal({"Renamed To: SC01-05 AC-DC - Back In Black.zip", "Renamed To: SC02-12 ABBA - Waterloo.zip"},
                      Reports.Where(Function(r) r.StartsWith("Renamed To:")).OrderBy(Function(r) r).ToArray())
     End Sub
@@ -76,6 +77,19 @@ Public Class RenameFromInternetTests
         songs = Run(ToolzActions.defAction.Bin_To_AudioG, False, "SC8101-05.bin")
         Assert.True(File.Exists(Path.Combine(songs, "SC8101-05.cdg")))
         Assert.False(File.Exists(Path.Combine(songs, "SC01-05 AC-DC - Back In Black.cdg")))
+    End Sub
+
+    ' CD+G To Bin renames the ripped bins, and its cue file lists them by their new names.
+    <Fact>
+    Public Sub CDGToBinRenamesTheRippedBinsFromTheService()
+        Store(Sub(o)
+                  o.LastDiscNumber = "SC8101"
+                  o.LastOutputFolder = Path.Combine(Dir, "out")
+              End Sub)
+        Run(ToolzActions.defAction.CDG_To_Bin, True, "Track05.cda")
+        Dim disc As String = Path.Combine(Dir, "out", "SC8101")
+        Assert.Equal({"SC01-05 AC-DC - Back In Black.bin", "SC8101.cue", "SC8101.txt"}, Directory.GetFiles(disc).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f, StringComparer.Ordinal))
+        Assert.Contains("""" & Path.Combine(disc, "SC01-05 AC-DC - Back In Black.bin").ToUpper() & """", File.ReadAllText(Path.Combine(disc, "SC8101.cue")))
     End Sub
 
 End Class
