@@ -103,8 +103,10 @@ Public Class BinToWav
             ST.Invoke(CInt(Percentage.PercentDone(BytesDone, CLng(TotalBytes))), _CancelFlag)
             If _CancelFlag Then Exit For
         Next
-        If FileLen(CDGFile) + FileLen(AudioFile) <> TotalBytes Then
-            ReDim a(CInt(TotalBytes - (FileLen(CDGFile) + FileLen(AudioFile))))
+        ' What the blocks left unread goes to the audio, unless cancelled. The open streams'
+        ' lengths count the buffered bytes; the WAV header's 44 are not from the image.
+        If Not _CancelFlag And StreamG.Length + StreamFinal.Length - 44 <> TotalBytes Then
+            ReDim a(CInt(TotalBytes - (StreamG.Length + StreamFinal.Length - 44)))
             a = br.ReadBytes(a.Length)
             bw.Write(a)
         End If
@@ -155,8 +157,8 @@ Public Class BinToWav
             ST.Invoke(CInt(Percentage.PercentDone(BytesDone, TotalBytes)), _CancelFlag)
             If _CancelFlag Then Exit For
         Next
-        If FileLen(CDGFile) + FileLen(AudioFile) <> TotalBytes Then
-            ReDim a(CInt(TotalBytes - (FileLen(CDGFile) + FileLen(AudioFile))))
+        If Not _CancelFlag And StreamG.Length + StreamF.Length <> TotalBytes Then
+            ReDim a(CInt(TotalBytes - (StreamG.Length + StreamF.Length)))
             a = br.ReadBytes(a.Length)
             bw.Write(a)
         End If

@@ -178,6 +178,14 @@ Public Class ConversionJobTests
             Go(ToolzActions.defAction.Bin_To_AudioG, bins)
             AssertFiles(bins, c.Item2)
         Next
+
+        ' The split alone, cancelled at its first block: its wav holds the header and that block's audio only.
+        Dim one As String = Path.Combine(Folder("split"), "c.bin")
+        File.WriteAllBytes(one, bin)
+        Dim split As New BinToWav(Sub(p As Integer, ByRef c As Boolean) c = True)
+        split.BinFilename = one
+        split.DoAction()
+        Assert.Equal(44 + 2352, New FileInfo(Path.ChangeExtension(one, ".wav")).Length)
     End Sub
 
     ' The lists offer Cleanup for a zip and a folder, and Start runs the chosen job to "Operation Complete".
