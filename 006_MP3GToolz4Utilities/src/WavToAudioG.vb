@@ -5,7 +5,7 @@ Public Class WavToAudioG
 
     ''' <summary>
     ''' Values index EncodeCommands through CInt(Encoder): OGG is 0 and MP3 is 1, so this order
-    ''' must match the array.
+    ''' must match the array. WMA has no command there, so nothing is encoded for it.
     ''' </summary>
     Public Enum EncodeType
         OGG
@@ -82,17 +82,19 @@ Public Class WavToAudioG
 
         'Check to see if audio file exists, if it does don't re-encode
         If Encoder = EncodeType.MP3 Then
-            ' Replace is case-sensitive: "C:\k\song.wav" gives "C:\k\song.mp3", but ".WAV" is
-            ' left in place.
-            _AudioFilename = f.Replace(".wav", ".mp3")
+            ' Only the extension changes: "C:\k\song.wav" gives "C:\k\song.mp3", "C:\k\SONG.WAV"
+            ' gives "C:\k\SONG.mp3".
+            _AudioFilename = Path.ChangeExtension(f, ".mp3")
             If File.Exists(_AudioFilename) Then
                 Exit Sub
             End If
         ElseIf Encoder = EncodeType.OGG Then
-            _AudioFilename = f.Replace(".wav", ".ogg")
+            _AudioFilename = Path.ChangeExtension(f, ".ogg")
             If File.Exists(_AudioFilename) Then
                 Exit Sub
             End If
+        Else
+            Exit Sub
         End If
 
         bass1 = New Bass
@@ -111,8 +113,8 @@ Public Class WavToAudioG
         ' The lone "-" makes oggenc read PCM from standard input and makes lame take standard
         ' input as its source. BASS_Encode_Start feeds that input. Both commands take the rate
         ' from Bitrate.
-        EncodeCommands(0) = "oggenc.exe -b " & _Bitrate & " -o """ & f.Replace(".wav", "") & ".ogg"" -"
-        EncodeCommands(1) = "lame.exe -b " & _Bitrate & " - """ & f.Replace(".wav", "") & ".mp3"""
+        EncodeCommands(0) = "oggenc.exe -b " & _Bitrate & " -o """ & Path.ChangeExtension(f, ".ogg") & """ -"
+        EncodeCommands(1) = "lame.exe -b " & _Bitrate & " - """ & Path.ChangeExtension(f, ".mp3") & """"
 
         ' A decode-only stream plays nothing and advances only as BASS_ChannelGetData pulls
         ' data from it.
@@ -162,8 +164,9 @@ Public Class WavToAudioG
     End Sub
 
     ''' <summary>
-    ''' The WAV is deleted afterwards whether encoding finished or never ran; a cancel keeps it,
-    ''' as it may hold the only copy of the audio. Errors from the delete are swallowed.
+    ''' The WAV is deleted afterwards only when the encoded file is there; a cancel or an encoding
+    ''' that failed or never ran keeps it, as it may hold the only copy of the audio. Errors from
+    ''' the delete are swallowed.
     ''' </summary>
     Private Sub ConvertFile(ByVal filename As String, ByVal formHandle As Integer)
         If filename Is Nothing Then Exit Sub
@@ -171,7 +174,7 @@ Public Class WavToAudioG
         If File.Exists(filename) Then
             EncodeFile(filename, formHandle)
         End If
-        If _CancelFlag Then Exit Sub
+        If _CancelFlag Or Not File.Exists(_AudioFilename) Then Exit Sub
 
         Try
             ' Read-only is cleared first because File.Delete throws on read-only files. The

@@ -188,6 +188,21 @@ Public Class ConversionJobTests
         Assert.Equal(44 + 2352, New FileInfo(Path.ChangeExtension(one, ".wav")).Length)
     End Sub
 
+    ' The encoder alone: an upper-case .WAV is encoded beside it under its own name, and a WAV it has no
+    ' encoder for (WMA) stays, as nothing else holds its audio.
+    <Fact>
+    Public Sub WavToAudioGEncodesBesideTheWavAndKeepsAWavItDidNotEncode()
+        For Each c In {Tuple.Create(WavToAudioG.EncodeType.MP3, "SONG.mp3"), Tuple.Create(WavToAudioG.EncodeType.WMA, "SONG.WAV")}
+            Dim wav As String = Path.Combine(Folder(c.Item1.ToString()), "SONG.WAV")
+            Sine("""" & wav & """")
+            Dim wo As New WavToAudioG(Sub(p As Integer, ByRef cancel As Boolean) Return)
+            wo.Encoder = c.Item1
+            wo.WavFilename = wav
+            wo.DoAction(IntPtr.Zero)
+            AssertFiles(Path.GetDirectoryName(wav), c.Item2)
+        Next
+    End Sub
+
     ' The lists offer Cleanup for a zip and a folder, and Start runs the chosen job to "Operation Complete".
     <Fact>
     Public Sub TheFormOffersCleanupAndStartsCleanupAndCreateCueTextFile()
