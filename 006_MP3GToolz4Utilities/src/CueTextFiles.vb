@@ -49,8 +49,9 @@ Public Class CueTextFiles
             For i As Integer = 0 To fileListing.Length - 1
                 trackCount = i + 1
 
-                ' The full path goes into the FILE line, upper-cased with the current culture.
-                ext = fileListing(i).ToUpper(System.Globalization.CultureInfo.CurrentCulture)
+                ' The full path goes into the FILE line, upper-cased with the invariant culture,
+                ' so no culture's casing (Turkish "i" to a dotted capital) changes a letter.
+                ext = fileListing(i).ToUpper(System.Globalization.CultureInfo.InvariantCulture)
 
                 temp = temp & "FILE """ & ext & """ BINARY" & vbCrLf
 

@@ -135,13 +135,20 @@ Public Class ConversionJobTests
         For Each f As String In {Path.Combine(songs, "a.bin"), Path.Combine(songs, "b.bin"), Path.Combine(inner, "c.bin")}
             File.WriteAllBytes(f, New Byte(2447) {})
         Next
-        Go(ToolzActions.defAction.Create_Cue_And_Text_Files, songs)
+        ' Under Turkish casing the paths still upper-case letter for letter ("inner" to "INNER").
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("tr-TR")
+        Try
+            Go(ToolzActions.defAction.Create_Cue_And_Text_Files, songs)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
         Dim cue As String = File.ReadAllText(Path.Combine(songs, "songs.cue")), txt As String = File.ReadAllText(Path.Combine(songs, "songs.txt"))
-        Assert.Contains("""" & Path.Combine(songs, "A.BIN").ToUpper() & """", cue)
+        Assert.Contains("""" & Path.Combine(songs, "A.BIN").ToUpperInvariant() & """", cue)
         Assert.Contains("  TRACK 02 CDG", cue)
         Assert.Contains(". B" & vbCrLf, txt)
         Assert.DoesNotContain("C.BIN", cue)
-        Assert.Contains("""" & Path.Combine(inner, "c.bin").ToUpper() & """", File.ReadAllText(Path.Combine(inner, "inner.cue")))
+        Assert.Contains("""" & Path.Combine(inner, "c.bin").ToUpperInvariant() & """", File.ReadAllText(Path.Combine(inner, "inner.cue")))
         Assert.Contains("01. C", File.ReadAllText(Path.Combine(inner, "inner.txt")))
     End Sub
 
