@@ -63,50 +63,54 @@ Public Class CDGRip
         Dim i As Integer
         Dim kBitsPerSec As Short
 
-        ' BASS keeps the error code of the last call, so a nonzero code here comes from
-        ' creating the CD stream. The track number is added to the message.
-        If Bass.BASS_ErrorGetCode() <> 0 Then
-            Throw New Exception("Error: " & Bass.BASS_ErrorGetCode().ToString & " " & Bass.BASS_GetErrorDescription(CType(Bass.BASS_ErrorGetCode(), Bass.Bass_ErrorCodes)).ToString & vbCrLf & "Track " & _TrackNumber.ToString)
-        End If
-
-        TrackLen = Bass.BASS_StreamGetLength(handleCDStream)
-        BytesRead = 0
-        ' Start time and total must be set before the loop because CalcTime measures rate and
-        ' remaining time from them.
-        sStartTime = Now
-        TotalBytes = TrackLen
-        While Bass.BASS_ChannelIsActive(handleCDStream) = Bass.BASS_ACTIVE_PLAYING
-            ReDim MusicTemp(CDA_TOTAL_BUFFER)
-            Length = Bass.BASS_ChannelGetData(handleCDStream, MusicTemp(0), CDA_TOTAL_BUFFER)
-            ' -1 is the error return of BASS_ChannelGetData.
-            If Length = -1 Then
-                Throw New Exception(Bass.BASS_GetErrorDescription(CType(Bass.BASS_ErrorGetCode(), Bass.Bass_ErrorCodes)).ToString & vbCrLf & "Track " & _TrackNumber.ToString)
+        ' The output is closed even when the rip throws, so the part-made file is not held.
+        Try
+            ' BASS keeps the error code of the last call, so a nonzero code here comes from
+            ' creating the CD stream. The track number is added to the message.
+            If Bass.BASS_ErrorGetCode() <> 0 Then
+                Throw New Exception("Error: " & Bass.BASS_ErrorGetCode().ToString & " " & Bass.BASS_GetErrorDescription(CType(Bass.BASS_ErrorGetCode(), Bass.Bass_ErrorCodes)).ToString & vbCrLf & "Track " & _TrackNumber.ToString)
             End If
-            ' Only the Length bytes actually returned are written, so a short final read adds
-            ' no padding.
-            For i = 0 To Length - 1
-                musicOutStream.Write(MusicTemp(i))
-            Next
-            BytesRead = Bass.BASS_ChannelGetPosition(handleCDStream)
-            m_RippedBytes = BytesRead
-            ' Cancel is tested after the block is written, so the file keeps everything read
-            ' up to that point.
-            If _CancelFlag Then
-                Exit While
-            End If
-            CalcTime()
 
-            ' One "x" is 150 KB/s, the 1x CD rate. Example: 1,764,000 B/s / 1000 = 1764, and
-            ' 1764 / 150 = 11.76, which CShort rounds to "12x".
-            kBitsPerSec = CShort(CShort(m_BytesPerSecond / 1000) / 150)
-            speed = kBitsPerSec.ToString & "x"
-            ST(Percentage.PercentDone(BytesRead, TrackLen), _CancelFlag, speed)
-        End While
-        Bass.BASS_StreamFree(0)
-        Bass.BASS_StreamFree(handleCDStream)
-        musicOutStream.Flush()
-        musicOutStream.Close()
-        musicOutput.Close()
+            TrackLen = Bass.BASS_StreamGetLength(handleCDStream)
+            BytesRead = 0
+            ' Start time and total must be set before the loop because CalcTime measures rate and
+            ' remaining time from them.
+            sStartTime = Now
+            TotalBytes = TrackLen
+            While Bass.BASS_ChannelIsActive(handleCDStream) = Bass.BASS_ACTIVE_PLAYING
+                ReDim MusicTemp(CDA_TOTAL_BUFFER)
+                Length = Bass.BASS_ChannelGetData(handleCDStream, MusicTemp(0), CDA_TOTAL_BUFFER)
+                ' -1 is the error return of BASS_ChannelGetData.
+                If Length = -1 Then
+                    Throw New Exception(Bass.BASS_GetErrorDescription(CType(Bass.BASS_ErrorGetCode(), Bass.Bass_ErrorCodes)).ToString & vbCrLf & "Track " & _TrackNumber.ToString)
+                End If
+                ' Only the Length bytes actually returned are written, so a short final read adds
+                ' no padding.
+                For i = 0 To Length - 1
+                    musicOutStream.Write(MusicTemp(i))
+                Next
+                BytesRead = Bass.BASS_ChannelGetPosition(handleCDStream)
+                m_RippedBytes = BytesRead
+                ' Cancel is tested after the block is written, so the file keeps everything read
+                ' up to that point.
+                If _CancelFlag Then
+                    Exit While
+                End If
+                CalcTime()
+
+                ' One "x" is 150 KB/s, the 1x CD rate. Example: 1,764,000 B/s / 1000 = 1764, and
+                ' 1764 / 150 = 11.76, which CShort rounds to "12x".
+                kBitsPerSec = CShort(CShort(m_BytesPerSecond / 1000) / 150)
+                speed = kBitsPerSec.ToString & "x"
+                ST(Percentage.PercentDone(BytesRead, TrackLen), _CancelFlag, speed)
+            End While
+            Bass.BASS_StreamFree(0)
+            Bass.BASS_StreamFree(handleCDStream)
+            musicOutStream.Flush()
+        Finally
+            musicOutStream.Close()
+            musicOutput.Close()
+        End Try
     End Sub
 
     Public Property DiscNumber() As String

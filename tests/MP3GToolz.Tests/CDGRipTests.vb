@@ -62,6 +62,14 @@ Public Class CDGRipTests
         Next
     End Sub
 
+    ' A track that can't be read throws; its output is closed all the same, so nothing holds the file.
+    <Fact>
+    Public Sub AFailedRipLeavesItsOutputFree()
+        IO.File.WriteAllBytes(Path.Combine(Drive, "Track01.cda"), New Byte(99) {})
+        Assert.ThrowsAny(Of Exception)(Sub() Rip(ToolzActions.defAction.CDG_To_Bin))
+        IO.File.Open(Path.Combine(Disc, "SC99-01.bin"), FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
+    End Sub
+
     ' A message box would hold the test here.
     <Fact>
     Public Sub OptionsAudioPageListsTheStandInDriveThatReadsCDG()
