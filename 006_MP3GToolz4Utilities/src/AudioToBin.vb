@@ -176,10 +176,13 @@ Public Class AudioToBin
     End Sub
     Public Sub DoAction(ByVal formHandle As IntPtr)
         ' If BASS cannot start, nothing is written. Once BASS has started it is always freed, even
-        ' when the audio file fails to load.
+        ' when the audio file fails to load or the conversion throws.
         If Not StartBass(formHandle) Then Exit Sub
-        If LoadAudioFile() Then RenameToBIN(_AudioFilename, formHandle.ToInt32())
-        StopBass()
+        Try
+            If LoadAudioFile() Then RenameToBIN(_AudioFilename, formHandle.ToInt32())
+        Finally
+            StopBass()
+        End Try
     End Sub
 #End Region
 End Class

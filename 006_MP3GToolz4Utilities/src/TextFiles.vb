@@ -8,9 +8,13 @@ Public Module TextFiles
             Kill(filename)
         End If
         Dim sWriter As New StreamWriter(filename)
-        sWriter.AutoFlush = True
-        sWriter.Write(inData)
-        sWriter.Close()
+        ' A failed write still closes the file.
+        Try
+            sWriter.AutoFlush = True
+            sWriter.Write(inData)
+        Finally
+            sWriter.Close()
+        End Try
         sWriter = Nothing
     End Sub
     Public Function ReadTextFile(ByVal filename As String, ByVal defaultValue As String) As String
