@@ -135,13 +135,20 @@ Public Class ConversionJobTests
         For Each f As String In {Path.Combine(songs, "a.bin"), Path.Combine(songs, "b.bin"), Path.Combine(inner, "c.bin")}
             File.WriteAllBytes(f, New Byte(2447) {})
         Next
-        Go(ToolzActions.defAction.Create_Cue_And_Text_Files, songs)
+        ' Under Turkish casing the paths still upper-case letter for letter ("inner" to "INNER").
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("tr-TR")
+        Try
+            Go(ToolzActions.defAction.Create_Cue_And_Text_Files, songs)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
         Dim cue As String = File.ReadAllText(Path.Combine(songs, "songs.cue")), txt As String = File.ReadAllText(Path.Combine(songs, "songs.txt"))
-        Assert.Contains("""" & Path.Combine(songs, "A.BIN").ToUpper() & """", cue)
+        Assert.Contains("""" & Path.Combine(songs, "A.BIN").ToUpperInvariant() & """", cue)
         Assert.Contains("  TRACK 02 CDG", cue)
         Assert.Contains(". B" & vbCrLf, txt)
         Assert.DoesNotContain("C.BIN", cue)
-        Assert.Contains("""" & Path.Combine(inner, "c.bin").ToUpper() & """", File.ReadAllText(Path.Combine(inner, "inner.cue")))
+        Assert.Contains("""" & Path.Combine(inner, "c.bin").ToUpperInvariant() & """", File.ReadAllText(Path.Combine(inner, "inner.cue")))
         Assert.Contains("01. C", File.ReadAllText(Path.Combine(inner, "inner.txt")))
     End Sub
 
@@ -178,6 +185,29 @@ Public Class ConversionJobTests
             CancelWhen = Function(p, op) op = c.Item1 & ": b.bin"
             Go(ToolzActions.defAction.Bin_To_AudioG, bins)
             AssertFiles(bins, c.Item2)
+        Next
+
+        ' The split alone, cancelled at its first block: its wav holds the header and that block's audio only.
+        Dim one As String = Path.Combine(Folder("split"), "c.bin")
+        File.WriteAllBytes(one, bin)
+        Dim split As New BinToWav(Sub(p As Integer, ByRef c As Boolean) c = True)
+        split.BinFilename = one
+        split.DoAction()
+        Assert.Equal(44 + 2352, New FileInfo(Path.ChangeExtension(one, ".wav")).Length)
+    End Sub
+
+    ' The encoder alone: an upper-case .WAV is encoded beside it under its own name, and a WAV it has no
+    ' encoder for (WMA) stays, as nothing else holds its audio.
+    <Fact>
+    Public Sub WavToAudioGEncodesBesideTheWavAndKeepsAWavItDidNotEncode()
+        For Each c In {Tuple.Create(WavToAudioG.EncodeType.MP3, "SONG.mp3"), Tuple.Create(WavToAudioG.EncodeType.WMA, "SONG.WAV")}
+            Dim wav As String = Path.Combine(Folder(c.Item1.ToString()), "SONG.WAV")
+            Sine("""" & wav & """")
+            Dim wo As New WavToAudioG(Sub(p As Integer, ByRef cancel As Boolean) Return)
+            wo.Encoder = c.Item1
+            wo.WavFilename = wav
+            wo.DoAction(IntPtr.Zero)
+            AssertFiles(Path.GetDirectoryName(wav), c.Item2)
         Next
     End Sub
 
