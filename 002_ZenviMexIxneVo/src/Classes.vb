@@ -34,14 +34,16 @@ Imports Microsoft.VisualBasic
             _StreamID = Value
 
             ' Runs even when the value is unchanged, so a fresh effect handle is requested each
-            ' time.
+            ' time; InitCompressor removes the one it replaces.
             InitCompressor()
             Update()
         End Set
     End Property
     Public Sub InitCompressor()
         ' Priority 0 is lower than the equalizer's 1, and BASS runs higher-priority effects first,
-        ' so on a shared stream the equalizer runs before the compressor.
+        ' so on a shared stream the equalizer runs before the compressor. The effect this handle
+        ' held is removed first, so a repeated call replaces it instead of adding a second one.
+        QuitCompressor()
         CompHandle = Bass.BASS_ChannelSetFX(_StreamID, Bass.FXType.BASS_FX_COMPRESSOR, 0)
     End Sub
     Public Sub QuitCompressor()
@@ -377,6 +379,9 @@ End Class
     End Sub
 
     Public Sub InitEqualizer()
+        ' The effects these handles held are removed first, so a repeated call replaces them
+        ' instead of stacking a second set.
+        QuitEqualizer()
         For i As Integer = 1 To 20
             ' Each band needs its own effect instance; all twenty share priority 1.
             EQHandle(i) = Bass.BASS_ChannelSetFX(_StreamID, Bass.FXType.BASS_FX_PARAMEQ, 1)

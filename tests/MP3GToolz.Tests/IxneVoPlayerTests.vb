@@ -71,6 +71,28 @@ Public Class IxneVoPlayerTests
         End Using
     End Sub
 
+    ' Setting StreamID to the stream it holds replaces the effects instead of adding a second set.
+    <Fact>
+    Public Sub EqualizerAndCompressorSetAgainOnTheirStreamKeepOneSetOfEffects()
+        Using t As New IxneVoTempDir
+            FilePlayerFactory.InitBass()
+            Dim p As iFilePlayer = FilePlayerFactory.OpenFile(t.Audio("song.wav", 2, 0, 2))
+            p.Load()
+            Dim eq As New Equalizer, comp As New CompressorLimiter
+            eq.StreamID = p.StreamID
+            comp.StreamID = p.StreamID
+            Dim eqFirst As Integer = CType(GetType(Equalizer).GetField("EQHandle", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(eq), Integer())(1)
+            Dim compFirst As Integer = CInt(GetType(CompressorLimiter).GetField("CompHandle", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(comp))
+            eq.StreamID = p.StreamID
+            comp.StreamID = p.StreamID
+            ' the first effects are no longer on the stream
+            Assert.Equal(Un4seen.BassLib21.Bass.BassBool.FALSE, Un4seen.BassLib21.Bass.BASS_ChannelRemoveFX(p.StreamID, eqFirst))
+            Assert.Equal(Un4seen.BassLib21.Bass.BassBool.FALSE, Un4seen.BassLib21.Bass.BASS_ChannelRemoveFX(p.StreamID, compFirst))
+            p.Close()
+            FilePlayerFactory.TerminateBass()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub VideoPlayerPlaysACdgOnTheGraphClock()
         Using t As New IxneVoTempDir, pb As New PictureBox
