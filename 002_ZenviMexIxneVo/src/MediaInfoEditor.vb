@@ -105,7 +105,10 @@ Public Class MediaInfoEditor
     Private Sub pRating_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pRating.MouseDown
     End Sub
 
-    Private Sub pRating_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pRating.MouseMove
+    ''' <summary>
+    ''' Handles the click only, so passing the mouse over the picture leaves the rating as chosen.
+    ''' </summary>
+    Private Sub pRating_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pRating.MouseDown
         Dim x As Integer = 0
         ' pRating is 65 px wide, so dividing by 13 gives six slots for indices 0 to 5. The Integer
         ' assignment rounds, so e.X = 6 gives 0.46 and index 0, and e.X = 7 gives 0.54 and index
@@ -282,9 +285,11 @@ Public Class MediaInfoEditor
 #Region "Preview Player"
     Private Sub bPlay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bPlay.Click
         If Player Is Nothing Then
-            ' The player is created on the first Play and reused after that. It is released only
-            ' when the dialog closes.
+            ' The player is created on the first Play and reused after that. It is released when
+            ' the dialog closes or another file is chosen.
             Player = FilePlayerFactory.OpenFile(tFilename.Text)
+            ' No player takes a file of another type, so there is nothing to play.
+            If Player Is Nothing Then Return
 
             ' Detect depends on DSP support in the player that was opened.
             If Player.SupportsDSP = False Then
@@ -314,6 +319,12 @@ Public Class MediaInfoEditor
 
         If file <> "" Then
             tFilename.Text = file
+            ' The next Play opens the chosen file.
+            If Not Player Is Nothing Then
+                Player.Stop()
+                Player.Close()
+                Player = Nothing
+            End If
         End If
     End Sub
 

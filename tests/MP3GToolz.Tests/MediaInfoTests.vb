@@ -57,8 +57,17 @@ Public Class MediaInfoTests
             Next
             Find(Of ComboBox)(editor, "tRating").SelectedIndex = 4
             Assert.Same(Find(Of PictureBox)(editor, "Rating4").Image, Find(Of PictureBox)(editor, "pRating").Image)
+            ' passing over the stars keeps the rating; a click on the second star picks 1
+            Dim mouse = Sub(name As String, button As MouseButtons) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Find(Of PictureBox)(editor, "pRating"), {New MouseEventArgs(button, 1, 14, 5, 0)})
+            mouse("OnMouseMove", MouseButtons.None)
+            Assert.Equal(4, Find(Of ComboBox)(editor, "tRating").SelectedIndex)
+            mouse("OnMouseDown", MouseButtons.Left)
+            Assert.Equal(1, Find(Of ComboBox)(editor, "tRating").SelectedIndex)
 
             tabs.SelectedIndex = 1
+            Find(Of TextBox)(editor, "tFilename").Text = "notes.txt"
+            Find(Of Button)(editor, "bPlay").PerformClick() ' a file no player takes plays nothing
+            Find(Of TextBox)(editor, "tFilename").Text = song
             FilePlayerFactory.InitBass()
             Find(Of Button)(editor, "bPlay").PerformClick()
             Pump(1600)
@@ -88,6 +97,11 @@ Public Class MediaInfoTests
             Assert.Equal(click, Find(Of TextBox)(editor, "tFilename").Text)
 
             tabs.SelectedIndex = 1
+            ' Play now plays the chosen file
+            Find(Of Button)(editor, "bPlay").PerformClick()
+            Pump(600)
+            Assert.Equal(12, seek.Maximum)
+            Find(Of Button)(editor, "bStop").PerformClick()
             Using failed As Windows.Forms.Timer = WhenOpen(AddressOf IsMessageBox, Sub(f) f.Close())
                 Find(Of Button)(editor, "bDetectBPM").PerformClick()
             End Using
