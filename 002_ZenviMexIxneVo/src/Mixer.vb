@@ -403,6 +403,7 @@
 		MyMixerLine = Nothing
 
 		MyMixerLine = New MixerLine
+		MyMixerLine.MixerID = Me._MixerID
 		MyMixerLine.ComponentType = MixerLine.defComponentType.MIXERLINE_COMPONENTTYPE_SRC_WAVEOUT
 		Try
 			i = MyMixerLine.Volume
@@ -414,6 +415,7 @@
 		MyMixerLine = Nothing
 
 		MyMixerLine = New MixerLine
+		MyMixerLine.MixerID = Me._MixerID
 		MyMixerLine.ComponentType = MixerLine.defComponentType.MIXERLINE_COMPONENTTYPE_SRC_MICROPHONE
 		Try
 			i = MyMixerLine.Volume
@@ -425,6 +427,7 @@
 		MyMixerLine = Nothing
 
 		MyMixerLine = New MixerLine
+		MyMixerLine.MixerID = Me._MixerID
 		MyMixerLine.ComponentType = MixerLine.defComponentType.MIXERLINE_COMPONENTTYPE_SRC_COMPACTDISC
 		Try
 			i = MyMixerLine.Volume
@@ -436,6 +439,7 @@
 		MyMixerLine = Nothing
 
 		MyMixerLine = New MixerLine
+		MyMixerLine.MixerID = Me._MixerID
 		MyMixerLine.ComponentType = MixerLine.defComponentType.MIXERLINE_COMPONENTTYPE_SRC_LINE
 		Try
 			i = MyMixerLine.Volume
@@ -447,6 +451,7 @@
 		MyMixerLine = Nothing
 
 		MyMixerLine = New MixerLine
+		MyMixerLine.MixerID = Me._MixerID
 		MyMixerLine.ComponentType = MixerLine.defComponentType.MIXERLINE_COMPONENTTYPE_SRC_SYNTHESIZER
 		Try
 			i = MyMixerLine.Volume
@@ -458,6 +463,7 @@
 		MyMixerLine = Nothing
 
 		MyMixerLine = New MixerLine
+		MyMixerLine.MixerID = Me._MixerID
 		MyMixerLine.ComponentType = MixerLine.defComponentType.MIXERLINE_COMPONENTTYPE_SRC_PCSPEAKER
 		Try
 			i = MyMixerLine.Volume
@@ -469,6 +475,7 @@
 		MyMixerLine = Nothing
 
 		MyMixerLine = New MixerLine
+		MyMixerLine.MixerID = Me._MixerID
 		MyMixerLine.ComponentType = MixerLine.defComponentType.MIXERLINE_COMPONENTTYPE_SRC_ANALOG
 		Try
 			i = MyMixerLine.Volume
@@ -480,6 +487,7 @@
 		MyMixerLine = Nothing
 
 		MyMixerLine = New MixerLine
+		MyMixerLine.MixerID = Me._MixerID
 		MyMixerLine.ComponentType = MixerLine.defComponentType.MIXERLINE_COMPONENTTYPE_SRC_AUXILIARY
 		Try
 			i = MyMixerLine.Volume

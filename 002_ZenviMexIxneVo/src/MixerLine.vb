@@ -433,7 +433,8 @@ Public Class MixerLine
                 ' dwControlID, lMinimum and lMaximum.
                 mxc = Marshal.PtrToStructure(mxlc.pamxctrl, GetType(MIXERCONTROL))
             Else
-                bRes = False
+                ' Without a volume control there is nothing to read, so Volume stays -1.
+                Return False
             End If
 
             mxcdBufSize = Marshal.SizeOf(GetType(MIXERCONTROLDETAILS))
@@ -452,8 +453,6 @@ Public Class MixerLine
             cdu = Marshal.PtrToStructure(mxcd.paDetails, GetType(MIXERCONTROLDETAILS_UNSIGNED))
 
             vCurrentVol = cdu.dwValue
-            ' bRes is False when the control lookup failed, even though the details call above
-            ' still ran.
             Return bRes
         Else
             Return False
@@ -642,8 +641,9 @@ Public Class MixerLine
     Private Function GetVolume(ByVal dc As defComponentType) As Integer
         Dim mxc As MIXERCONTROL
         Dim vol As Integer
+        Dim hmx As Integer
         ' call get volume control
-        mixerOpen(_MixerID, 0, 0, 0, 0)
+        mixerOpen(hmx, _MixerID, 0, 0, 0)
         GetVolumeControl(_MixerID, dc, defControlType.MIXERCONTROL_CONTROLTYPE_VOLUME, mxc, vol)
         ' Maximum and Minimum are refreshed on every read. When the lookup fails they become 0,
         ' because GetVolumeControl resets mxc first.
@@ -651,7 +651,7 @@ Public Class MixerLine
         _Minimum = mxc.lMinimum
         ' The handle is closed after each read, so every Volume read opens and closes the mixer
         ' again.
-        mixerClose(_MixerID)
+        mixerClose(hmx)
         Return vol
 
     End Function
@@ -663,19 +663,22 @@ Public Class MixerLine
     Private Sub SetVolume(ByVal dc As defComponentType, ByVal vVolume As Integer)
         Dim mxc As MIXERCONTROL
         Dim vol As Integer
+        Dim hmx As Integer
+        Dim found As Boolean
 
         ' call get volume control
         vol = vVolume
-        mixerOpen(_MixerID, 0, 0, 0, 0)
+        mixerOpen(hmx, _MixerID, 0, 0, 0)
         ' This first lookup is only needed to get the control ID and its range in mxc. It
         ' overwrites vol with the current level.
-        GetVolumeControl(_MixerID, dc, defControlType.MIXERCONTROL_CONTROLTYPE_VOLUME, mxc, vol)
+        found = GetVolumeControl(_MixerID, dc, defControlType.MIXERCONTROL_CONTROLTYPE_VOLUME, mxc, vol)
 
         ' Clamp to the range the driver reports for this control, not to the Maximum property. If
-        ' the line or control lookup failed, mxc is all zero, so any request clamps to 0.
+        ' the line or control lookup failed, mxc is all zero, so any request clamps to 0 and
+        ' nothing is set; the read-back below then throws.
         If (vVolume > mxc.lMaximum) Then vVolume = mxc.lMaximum
         If (vVolume < mxc.lMinimum) Then vVolume = mxc.lMinimum
-        SetVolumeControl(_MixerID, mxc, vVolume)
+        If found Then SetVolumeControl(_MixerID, mxc, vVolume)
         'Verify change
         GetVolumeControl(_MixerID, dc, defControlType.MIXERCONTROL_CONTROLTYPE_VOLUME, mxc, vol)
         ' The read-back is compared with the clamped request, not the caller's value. For example,
@@ -683,7 +686,7 @@ Public Class MixerLine
         ' does not throw.
         If vVolume <> vol Then Throw New Exception("Cannot Set Volume")
 
-        mixerClose(_MixerID)
+        mixerClose(hmx)
     End Sub
 End Class
 

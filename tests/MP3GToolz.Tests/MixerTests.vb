@@ -29,6 +29,19 @@ Public Class MixerTests
         Assert.Equal("Stand-in Mixer", mixer.MixerName)
     End Sub
 
+    ' The stand-in has device 0 only: a line or mixer on device 1 reads nothing of device 0.
+    <Fact>
+    Public Sub LinesOfAnotherMixerIDUseThatDevice()
+        Dim wave As New MixerLine
+        wave.MixerID = 1
+        wave.ComponentType = MixerLine.defComponentType.MIXERLINE_COMPONENTTYPE_SRC_WAVEOUT
+        Assert.Equal(-1, wave.Volume)
+        Assert.Equal(1, wave.MixerID)
+        Dim mixer As New Mixer
+        mixer.MixerID = 1
+        Assert.Equal(0, mixer.Count)
+    End Sub
+
     <Fact>
     Public Sub VolumeSetOnALineReadsBackAndReachesTheDevice()
         Line(MixerLine.defComponentType.MIXERLINE_COMPONENTTYPE_SRC_MICROPHONE).Volume = 1234
@@ -46,7 +59,10 @@ Public Class MixerTests
         Dim pcSpeaker As MixerLine = Line(MixerLine.defComponentType.MIXERLINE_COMPONENTTYPE_SRC_PCSPEAKER)
         Assert.Equal("", pcSpeaker.Name)
         Assert.Equal(-1, pcSpeaker.Volume)
+        Dim speakers As Integer = Line(MixerLine.defComponentType.MIXERLINE_COMPONENTTYPE_DST_SPEAKERS).Volume
         Assert.Throws(Of Exception)(Sub() pcSpeaker.Volume = 100)
+        ' the refused volume reaches no other control
+        Assert.Equal(speakers, Line(MixerLine.defComponentType.MIXERLINE_COMPONENTTYPE_DST_SPEAKERS).Volume)
     End Sub
 
 End Class
