@@ -48,10 +48,10 @@ Public NotInheritable Class FilePlayerFactory
 
         For i As Integer = 0 To drives.Length - 1
             If drives(i).ToUpper(System.Globalization.CultureInfo.CurrentCulture) <> "A:\" And drives(i).ToUpper(System.Globalization.CultureInfo.CurrentCulture) <> "B:\" Then
-                ' Drops the drive prefix, e.g. D:\Music\a.mp3 on E:\ → E:\Music\a.mp3. A name
-                ' under three characters throws here, outside the Try.
-                tmp = drives(i) & filename.Substring(3)
                 Try
+                    ' Drops the root, e.g. D:\Music\a.mp3 on E:\ → E:\Music\a.mp3; a name without
+                    ' a root is tried whole. A name GetPathRoot refuses, such as "", is skipped.
+                    tmp = drives(i) & filename.Substring(Path.GetPathRoot(filename).Length)
                     If File.Exists(tmp) Then
 
                         Return tmp

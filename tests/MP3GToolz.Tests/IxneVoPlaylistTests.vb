@@ -78,6 +78,9 @@ Public Class IxneVoPlaylistTests
             Dim f As String = t.Cdg("x.cdg", 1)
             Assert.Equal(f, FilePlayerFactory.ResolveFilename(f))
             Assert.Equal("", FilePlayerFactory.ResolveFilename(f & ".none"))
+            ' a name without a root is tried whole on each drive; a short one gives "" too
+            Assert.Equal(f, FilePlayerFactory.ResolveFilename(f.Substring(Path.GetPathRoot(f).Length)))
+            Assert.Equal("", FilePlayerFactory.ResolveFilename("ab"))
         End Using
     End Sub
 
