@@ -49,7 +49,12 @@ Public Class Log
                 os.Close()
                 message = String.Format(strFormat, arg)
             Catch se As Exception
-                ' Nothing else we can do
+                ' Nothing else we can do. The file is closed, dropping the unwritten entry, so
+                ' later writes can open it.
+                Try
+                    os.BaseStream.Close()
+                Catch
+                End Try
                 Return
             End Try
         Finally
@@ -83,7 +88,12 @@ Public Class Log
             os.Write(strFormat + vbCrLf)
             os.Close()
         Catch e As Exception
-            ' Nothing else we can do
+            ' Nothing else we can do. The file is closed, dropping the unwritten entry, so later
+            ' writes can open it.
+            Try
+                os.BaseStream.Close()
+            Catch
+            End Try
             Debug.WriteLine(e.ToString)
             Return
         Finally
