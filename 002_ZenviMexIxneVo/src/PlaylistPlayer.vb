@@ -398,7 +398,7 @@ Public Class PlaylistPlayer
 
         Log.Write(_LogFile, "Loading File: " & _Filename)
         PlayerNew.Load()
-        If PlayerNew.VideoOutput Is Nothing Then MsgBox("Video Output is nothing")
+        If PlayerNew.VideoOutput Is Nothing Then Log.Write(_LogFile, "Video Output is nothing")
 
         Log.Write(_LogFile, "Cueing File: " & _Filename)
 
