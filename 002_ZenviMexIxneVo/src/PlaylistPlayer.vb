@@ -358,10 +358,14 @@ Public Class PlaylistPlayer
 
     ''' <summary>
     ''' Takes the first unplayed item of the current playlist and loads it into PlayerNew. It does
-    ''' nothing when BreakAfter is set or no item is left, and PlayerNew then stays as it was.
+    ''' nothing when BreakAfter is set, an item is already cued or no item is left, and PlayerNew
+    ''' then stays as it was.
     ''' </summary>
     Private Sub CueEvent(ByVal state As Object)
         If _BreakAfter Then Exit Sub
+        ' A cued item is kept for the next PlayEvent, so Play, Next or a seek neither drop its
+        ' player unclosed nor skip the item, which is already marked played.
+        If Not PlayerNew Is Nothing Then Exit Sub
 
         Log.Write(_LogFile, "BeforeCueEvent")
         _ps(PlayStatusType.BeforeCueEvent, Nothing, _Playlists.CurrentPlaylist, -1)
@@ -572,7 +576,8 @@ Public Class PlaylistPlayer
 #End Region
 
     Public Sub [Next]()
-        ' Cues and starts the next unplayed item at once, without waiting for the timers.
+        ' Starts the cued item, or cues and starts the next unplayed one, at once, without waiting
+        ' for the timers.
         CueEvent(25)
         PlayEvent(25)
     End Sub
@@ -662,8 +667,8 @@ Public Class PlaylistPlayer
     End Sub
 
     ''' <summary>
-    ''' Resumes a paused track. In any other state, including while playing, it cues and starts the
-    ''' next unplayed item immediately.
+    ''' Resumes a paused track. In any other state, including while playing, it starts the cued item,
+    ''' or cues and starts the next unplayed one, immediately.
     ''' </summary>
     Public Sub Play() Implements iFilePlayer.Play
         If Player Is Nothing Then
