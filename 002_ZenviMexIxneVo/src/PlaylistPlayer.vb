@@ -216,6 +216,8 @@ Public Class PlaylistPlayer
             ' armed. Otherwise both sets would fire.
             KillCueTimer()
             KillPlayTimer()
+            ' While paused they stay stopped until Play or Pause resumes the track.
+            If Player.StreamState = iFilePlayer.FilePlayState.Paused Then Exit Property
 
             ' CueOut counts seconds trimmed from the end. For example, 180 - 60 - 4 = 116 s left,
             ' so the cue is at 111 s and play at 116 s.
@@ -662,6 +664,14 @@ Public Class PlaylistPlayer
     Public Sub Pause() Implements iFilePlayer.Pause
         If Player Is Nothing Then Exit Sub
         Player.Pause()
+        ' Pause toggles. The cue and play timers stop with the track and are armed again from its
+        ' position when it resumes, as a seek arms them.
+        KillCueTimer()
+        KillPlayTimer()
+        If Player.StreamState = iFilePlayer.FilePlayState.Running Then
+            StartCueTimer(Player.StreamLength - Player.StreamPosition - Player.CueOut - CueDiff)
+            StartPlayTimer(Player.StreamLength - Player.StreamPosition - Player.CueOut)
+        End If
         ' Pause and Stop events always report item index 0.
         _ps(PlayStatusType.PauseEvent, Nothing, Me.Playlists.CurrentPlaylist, 0)
     End Sub
@@ -681,6 +691,9 @@ Public Class PlaylistPlayer
 
         If Player.StreamState = iFilePlayer.FilePlayState.Paused Then
             Player.Play()
+            ' Pause stopped the timers, so they are armed again from the position.
+            StartCueTimer(Player.StreamLength - Player.StreamPosition - Player.CueOut - CueDiff)
+            StartPlayTimer(Player.StreamLength - Player.StreamPosition - Player.CueOut)
             _ps(PlayStatusType.PlayEvent, Nothing, Me.Playlists.CurrentPlaylist, 0)
         Else
             Debug.WriteLine("CueEvent")
