@@ -202,8 +202,10 @@ Public Class AudioPlayer
 
     End Sub
     Public Sub Play() Implements iFilePlayer.Play
-        ' Resuming from pause skips the fade-in and does not restart the graphics.
+        ' Resuming from pause skips the fade-in, and the paused graphics run on from where they
+        ' stopped.
         If Bass.BASS_ChannelIsActive(_StreamFX) = Bass.BASS_ACTIVE.BASS_ACTIVE_PAUSED Then
+            If Not IntPlayer Is Nothing Then IntPlayer.Play()
             BB = Bass.BASS_ChannelPlay(_StreamFX, False)
         Else
             ' Starts at half volume and slides to full over 1000 ms, e.g. 100 → 50, back to
