@@ -161,6 +161,12 @@ Public Class AudioPlayer
         BB = Bass.BASS_ChannelStop(_StreamFX)
         Bass.BASS_StreamFree(_StreamID)
         Bass.BASS_StreamFree(_StreamFX)
+        ' The graphics player is stopped and closed with the track; Load opens it again.
+        If Not IntPlayer Is Nothing Then
+            IntPlayer.Stop()
+            IntPlayer.Close()
+            IntPlayer = Nothing
+        End If
     End Sub
 
     Public Sub Cue() Implements iFilePlayer.Cue
