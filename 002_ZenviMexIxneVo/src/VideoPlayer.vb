@@ -556,11 +556,14 @@ Public Class VideoPlayer
         If playState = ePlayState.Running Then
             ' Pause the graph
             mediaCtrl.Pause()
+            playState = ePlayState.Paused
         ElseIf playState = ePlayState.Paused Then
             ' Resume graph from a pause, you run it!
             mediaCtrl.Run()
+            playState = ePlayState.Running
         Else
             mediaCtrl.Run()
+            playState = ePlayState.Running
         End If
     End Sub
 
