@@ -738,6 +738,8 @@ Public Class VideoPlayer
 #Region " Timer code "
 
     Public Sub StartFadeTimer()
+        ' Each fade counts down from full volume again.
+        CurrentVolume = 100
         tcb = AddressOf TimerMethod
         ' The first tick comes 400 ms after this call, then one every 400 ms on a thread-pool
         ' thread. The fade and the Stop that ends it therefore run off the UI thread.
