@@ -89,7 +89,9 @@ Public Class DetectCuePointsThread
         If Not _thSubThread Is Nothing Then
             MyBase.Stop()
 
-            While _thSubThread.ThreadState = ThreadState.AbortRequested
+            ' Waits until the worker has finished the file it is measuring and ended, so a later
+            ' Start cannot run a second worker beside it.
+            While Not _thSubThread.Join(100)
                 Debug.WriteLine("DetectCuePoints() Stop: " & Environment.TickCount.ToString)
             End While
 
