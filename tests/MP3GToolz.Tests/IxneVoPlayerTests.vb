@@ -60,6 +60,10 @@ Public Class IxneVoPlayerTests
             Assert.True(p.UsesDirectShow) ' the .cdg beside it is loaded and running
             Thread.Sleep(1600)
             Assert.InRange(p.StreamPosition, 1.0F, 2.0F)
+            p.Pause()
+            Assert.False(p.UsesDirectShow) ' the graphics pause with the sound
+            p.Play()
+            Assert.True(p.UsesDirectShow) ' and run again when it resumes
             p.AudioKey = 2 ' as tbKey does
             p.StreamVolume = 40
             Assert.Equal(40S, p.StreamVolume)
@@ -86,9 +90,26 @@ Public Class IxneVoPlayerTests
             Assert.InRange(pos, 0.2F, 1.0F)
             vp.StreamPosition = 2
             Assert.InRange(vp.StreamPosition, 2.0F, 2.5F)
+            vp.Pause()
+            Assert.Equal(iFilePlayer.FilePlayState.Paused, vp.StreamState)
+            vp.Pause()
+            Assert.Equal(iFilePlayer.FilePlayState.Running, vp.StreamState)
             vp.Stop()
             Assert.Equal(iFilePlayer.FilePlayState.Init, vp.StreamState)
             Assert.Equal(0.0F, vp.StreamPosition)
+            vp.Load()
+            vp.Play()
+            vp.StopFade()
+            Dim until As Date = Now.AddSeconds(10)
+            While vp.StreamState <> iFilePlayer.FilePlayState.Init AndAlso Now < until
+                Thread.Sleep(100)
+            End While
+            vp.Load()
+            vp.Play()
+            vp.StopFade() ' a second fade starts from full volume again
+            Thread.Sleep(1000)
+            Assert.Equal(iFilePlayer.FilePlayState.Running, vp.StreamState)
+            vp.Stop()
         End Using
     End Sub
 

@@ -35,6 +35,13 @@ Public Class IxneVoPlaylistTests
             Assert.Equal(0.0F, pl(0).CueIn)
             Assert.InRange(pl(1).CueIn, 0.95F, 1.05F)
             Assert.InRange(pl(1).CueOut, 1.45F, 1.55F)
+
+            pl(1).CueIn = 0
+            Dim dt As New DetectCuePointsThread
+            dt.Playlist = pl
+            dt.Start()
+            dt.Stop() ' waits for the file being measured
+            Assert.InRange(pl(1).CueIn, 0.95F, 1.05F)
         End Using
     End Sub
 
@@ -60,6 +67,31 @@ Public Class IxneVoPlaylistTests
                           "BeforeCueEvent-1", "CueEvent1", "PlayEvent1", "AfterPlayEvent1"}, events.Take(8))
             Assert.Equal(pl(1).FileName, pp.Filename)
             Assert.True(pl(0).Played AndAlso pl(1).Played)
+            pp.Stop()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PlaylistPlayerWithoutVideoHoldsItsTimersWhilePausedAndNextPlaysTheCuedItem()
+        Using t As New IxneVoTempDir
+            Dim events As New Concurrent.ConcurrentQueue(Of String)
+            Dim pp As New PlaylistPlayer(Sub(pst, pli, cur, idx) events.Enqueue(pst.ToString() & idx), True, IntPtr.Zero)
+            Dim pl As New Playlist
+            For i As Integer = 0 To 2
+                pl.Add(New Playlist.PlaylistItem With {.FileName = t.Audio("s" & i & ".wav", 8, 0, 8), .Duration = 8, .CueOut = 1})
+            Next
+            pp.Playlists.Add(pl)
+            Assert.True(Threading.Tasks.Task.Run(AddressOf pp.Play).Wait(5000)) ' audio only: the cue waits on no message box
+            pp.Pause()
+            Threading.Thread.Sleep(2500) ' the cue was due 2 s after the start
+            Assert.Equal({"BeforeCueEvent-1", "CueEvent0", "PlayEvent0", "AfterPlayEvent0", "PauseEvent0"}, events)
+            pp.Play()
+            Dim until As Date = Now.AddSeconds(4)
+            While Not events.Contains("CueEvent1") AndAlso Now < until
+                Threading.Thread.Sleep(100)
+            End While
+            pp.Next()
+            Assert.Equal(pl(1).FileName, pp.Filename)
             pp.Stop()
         End Using
     End Sub
