@@ -161,6 +161,12 @@ Public Class AudioPlayer
         BB = Bass.BASS_ChannelStop(_StreamFX)
         Bass.BASS_StreamFree(_StreamID)
         Bass.BASS_StreamFree(_StreamFX)
+        ' The graphics player is stopped and closed with the track; Load opens it again.
+        If Not IntPlayer Is Nothing Then
+            IntPlayer.Stop()
+            IntPlayer.Close()
+            IntPlayer = Nothing
+        End If
     End Sub
 
     Public Sub Cue() Implements iFilePlayer.Cue
@@ -202,8 +208,10 @@ Public Class AudioPlayer
 
     End Sub
     Public Sub Play() Implements iFilePlayer.Play
-        ' Resuming from pause skips the fade-in and does not restart the graphics.
+        ' Resuming from pause skips the fade-in, and the paused graphics run on from where they
+        ' stopped.
         If Bass.BASS_ChannelIsActive(_StreamFX) = Bass.BASS_ACTIVE.BASS_ACTIVE_PAUSED Then
+            If Not IntPlayer Is Nothing Then IntPlayer.Play()
             BB = Bass.BASS_ChannelPlay(_StreamFX, False)
         Else
             ' Starts at half volume and slides to full over 1000 ms, e.g. 100 → 50, back to

@@ -216,6 +216,8 @@ Public Class PlaylistPlayer
             ' armed. Otherwise both sets would fire.
             KillCueTimer()
             KillPlayTimer()
+            ' While paused they stay stopped until Play or Pause resumes the track.
+            If Player.StreamState = iFilePlayer.FilePlayState.Paused Then Exit Property
 
             ' CueOut counts seconds trimmed from the end. For example, 180 - 60 - 4 = 116 s left,
             ' so the cue is at 111 s and play at 116 s.
@@ -358,10 +360,14 @@ Public Class PlaylistPlayer
 
     ''' <summary>
     ''' Takes the first unplayed item of the current playlist and loads it into PlayerNew. It does
-    ''' nothing when BreakAfter is set or no item is left, and PlayerNew then stays as it was.
+    ''' nothing when BreakAfter is set, an item is already cued or no item is left, and PlayerNew
+    ''' then stays as it was.
     ''' </summary>
     Private Sub CueEvent(ByVal state As Object)
         If _BreakAfter Then Exit Sub
+        ' A cued item is kept for the next PlayEvent, so Play, Next or a seek neither drop its
+        ' player unclosed nor skip the item, which is already marked played.
+        If Not PlayerNew Is Nothing Then Exit Sub
 
         Log.Write(_LogFile, "BeforeCueEvent")
         _ps(PlayStatusType.BeforeCueEvent, Nothing, _Playlists.CurrentPlaylist, -1)
@@ -398,7 +404,7 @@ Public Class PlaylistPlayer
 
         Log.Write(_LogFile, "Loading File: " & _Filename)
         PlayerNew.Load()
-        If PlayerNew.VideoOutput Is Nothing Then MsgBox("Video Output is nothing")
+        If PlayerNew.VideoOutput Is Nothing Then Log.Write(_LogFile, "Video Output is nothing")
 
         Log.Write(_LogFile, "Cueing File: " & _Filename)
 
@@ -572,7 +578,8 @@ Public Class PlaylistPlayer
 #End Region
 
     Public Sub [Next]()
-        ' Cues and starts the next unplayed item at once, without waiting for the timers.
+        ' Starts the cued item, or cues and starts the next unplayed one, at once, without waiting
+        ' for the timers.
         CueEvent(25)
         PlayEvent(25)
     End Sub
@@ -657,13 +664,21 @@ Public Class PlaylistPlayer
     Public Sub Pause() Implements iFilePlayer.Pause
         If Player Is Nothing Then Exit Sub
         Player.Pause()
+        ' Pause toggles. The cue and play timers stop with the track and are armed again from its
+        ' position when it resumes, as a seek arms them.
+        KillCueTimer()
+        KillPlayTimer()
+        If Player.StreamState = iFilePlayer.FilePlayState.Running Then
+            StartCueTimer(Player.StreamLength - Player.StreamPosition - Player.CueOut - CueDiff)
+            StartPlayTimer(Player.StreamLength - Player.StreamPosition - Player.CueOut)
+        End If
         ' Pause and Stop events always report item index 0.
         _ps(PlayStatusType.PauseEvent, Nothing, Me.Playlists.CurrentPlaylist, 0)
     End Sub
 
     ''' <summary>
-    ''' Resumes a paused track. In any other state, including while playing, it cues and starts the
-    ''' next unplayed item immediately.
+    ''' Resumes a paused track. In any other state, including while playing, it starts the cued item,
+    ''' or cues and starts the next unplayed one, immediately.
     ''' </summary>
     Public Sub Play() Implements iFilePlayer.Play
         If Player Is Nothing Then
@@ -676,6 +691,9 @@ Public Class PlaylistPlayer
 
         If Player.StreamState = iFilePlayer.FilePlayState.Paused Then
             Player.Play()
+            ' Pause stopped the timers, so they are armed again from the position.
+            StartCueTimer(Player.StreamLength - Player.StreamPosition - Player.CueOut - CueDiff)
+            StartPlayTimer(Player.StreamLength - Player.StreamPosition - Player.CueOut)
             _ps(PlayStatusType.PlayEvent, Nothing, Me.Playlists.CurrentPlaylist, 0)
         Else
             Debug.WriteLine("CueEvent")

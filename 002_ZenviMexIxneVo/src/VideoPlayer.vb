@@ -556,11 +556,14 @@ Public Class VideoPlayer
         If playState = ePlayState.Running Then
             ' Pause the graph
             mediaCtrl.Pause()
+            playState = ePlayState.Paused
         ElseIf playState = ePlayState.Paused Then
             ' Resume graph from a pause, you run it!
             mediaCtrl.Run()
+            playState = ePlayState.Running
         Else
             mediaCtrl.Run()
+            playState = ePlayState.Running
         End If
     End Sub
 
@@ -735,6 +738,8 @@ Public Class VideoPlayer
 #Region " Timer code "
 
     Public Sub StartFadeTimer()
+        ' Each fade counts down from full volume again.
+        CurrentVolume = 100
         tcb = AddressOf TimerMethod
         ' The first tick comes 400 ms after this call, then one every 400 ms on a thread-pool
         ' thread. The fade and the Stop that ends it therefore run off the UI thread.
