@@ -227,7 +227,8 @@ namespace OrmLib
 						if(tempReadOnly) dataSet.Tables[tableName].PrimaryKey[0].ReadOnly = true;
 					}
 				}
-				dataSet.AcceptChanges();  
+				if (!printOnly)
+					dataSet.AcceptChanges();  
 				OnCommited();
 				return sql;
 			}
@@ -289,8 +290,9 @@ namespace OrmLib
 			DataSet ds;
 			try 
 			{
-				comm.CommandText = viewOrTableName;
-				comm.CommandType = CommandType.TableDirect;
+				// SqlClient has no TableDirect, so the table is read by a SELECT.
+				comm.CommandText = "SELECT * FROM [" + viewOrTableName.Replace("]", "]]") + "]";
+				comm.CommandType = CommandType.Text;
 				SqlDataAdapter adapter = new SqlDataAdapter(comm);
 				ds = new DataSet();
 				ds.Locale = CultureInfo.CurrentCulture;
@@ -1070,11 +1072,11 @@ namespace OrmLib
 								_postSql.AppendFormat("{0}{1}{2}", TypeHelper.QuoteChar(objParentId.GetType(), true), TypeHelper.CastTypeToString(objParentId), TypeHelper.QuoteChar(objParentId.GetType(), false));
 							}
 						}
-						_postSql.Append(" WHERE [");
+						_postSql.Append(" WHERE ");
 
 						for(int ix=0; ix < rel.ChildTable.PrimaryKey.Length; ix++)
 						{
-							_postSql.Append(rel.ChildTable.PrimaryKey[ix].ColumnName);
+							_postSql.Append("[" + rel.ChildTable.PrimaryKey[ix].ColumnName);
 							_postSql.Append("] = ");
 							if (dr.Table.PrimaryKey[ix].AutoIncrement)
 							{	

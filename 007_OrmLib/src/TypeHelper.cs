@@ -36,6 +36,8 @@ namespace OrmLib
 
 		internal static string CastTypeToString(object val)
 		{
+			if (val == null)
+				return "NULL";
 			Type type = val.GetType();
 
 			// SqlTypes values whose IsNull is true, and DBNull, become the literal NULL.
@@ -62,10 +64,12 @@ namespace OrmLib
 					return ((decimal)val).ToString(CultureInfo.InvariantCulture.NumberFormat);
 				case "Double":
 					return ((double)val).ToString(CultureInfo.InvariantCulture.NumberFormat);
+				case "Single":
+					return ((float)val).ToString(CultureInfo.InvariantCulture.NumberFormat);
 				case "DateTime":
 					// The date is written with a fixed pattern and a CONVERT style, so the text
 					// does not depend on the culture or on the server's date settings.
-					return string.Format("CONVERT(DATETIME,'{0:yyyy-MM-dd HH:mm:ss:fff}',121)", (DateTime) val);
+					return string.Format(CultureInfo.InvariantCulture, "CONVERT(DATETIME,'{0:yyyy-MM-dd HH:mm:ss:fff}',121)", (DateTime) val);
 				default:
 					// Strings and other types get their quotes doubled but no surrounding quotes.
 					// QuoteChar supplies those.

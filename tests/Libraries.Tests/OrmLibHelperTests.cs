@@ -1,8 +1,13 @@
 using System;
 using System.Collections;
 using System.Collections.Specialized;
+using System.ComponentModel;
 using System.Data;
+using System.Globalization;
 using System.IO;
+using System.Reflection;
+using System.Threading;
+using System.Web.UI;
 using System.Web.UI.WebControls;
 using OrmLib;
 using Xunit;
@@ -11,18 +16,51 @@ namespace Libraries.Tests
 {
 	public class OrmLibHelperTests
 	{
+		// Finnish writes times as 14.25.10 and decimals as 2,5.
+		static void InFinnish(Action action)
+		{
+			CultureInfo old = Thread.CurrentThread.CurrentCulture;
+			Thread.CurrentThread.CurrentCulture = new CultureInfo("fi-FI");
+			try { action(); }
+			finally { Thread.CurrentThread.CurrentCulture = old; }
+		}
+
 		[Fact]
 		public void TypeHelperWritesValuesAsSqlLiteralsInTheInsert()
 		{
 			DataSet ds = new DataSet();
 			DataTable t = ds.Tables.Add("T");
-			foreach (Type type in new Type[] { typeof(int), typeof(bool), typeof(double), typeof(DateTime), typeof(byte[]), typeof(string), typeof(string) })
+			foreach (Type type in new Type[] { typeof(int), typeof(bool), typeof(double), typeof(float), typeof(DateTime), typeof(byte[]), typeof(string), typeof(string) })
 				t.Columns.Add("C" + t.Columns.Count, type);
 			t.PrimaryKey = new DataColumn[] { t.Columns[0] };
-			t.Rows.Add(7, true, 1.5, new DateTime(2004, 5, 23, 14, 25, 10, 487), new byte[] { 10, 255 }, "O'Brien", null);
-			string sql = new DataManagerBase("", ds).CommitAllDebug();
-			Assert.Contains("VALUES\t( 7, 1, 1.5, CONVERT(DATETIME,'2004-05-23 14:25:10:487',121), 0x0AFF, N'O''Brien', default)", sql);
+			t.Rows.Add(7, true, 1.5, 2.5f, new DateTime(2004, 5, 23, 14, 25, 10, 487), new byte[] { 10, 255 }, "O'Brien", null);
+			string sql = null;
+			InFinnish(() => sql = new DataManagerBase("", ds).CommitAllDebug());
+			Assert.Contains("VALUES\t( 7, 1, 1.5, 2.5, CONVERT(DATETIME,'2004-05-23 14:25:10:487',121), 0x0AFF, N'O''Brien', default)", sql);
+			// The debug commit only prints: the row is still to be written.
+			Assert.Equal(DataRowState.Added, t.Rows[0].RowState);
 			Assert.Equal("NOT LIKE", TypeHelper.GetOperator(MatchType.NotLike));
+			Assert.Equal("NULL", typeof(TypeHelper).GetMethod("CastTypeToString", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { null }));
+		}
+
+		[Fact]
+		public void CommitSetsTheNewParentKeyOnChildrenWithTwoColumnKeys()
+		{
+			DataSet ds = new DataSet();
+			DataTable parent = ds.Tables.Add("P");
+			parent.Columns.Add("Id", typeof(int)).AutoIncrement = true;
+			parent.Columns.Add("Name", typeof(string));
+			parent.PrimaryKey = new DataColumn[] { parent.Columns[0] };
+			DataTable child = ds.Tables.Add("C");
+			child.Columns.Add("A", typeof(int));
+			child.Columns.Add("B", typeof(int));
+			child.Columns.Add("PId", typeof(int));
+			child.PrimaryKey = new DataColumn[] { child.Columns[0], child.Columns[1] };
+			ds.Relations.Add("P_C", parent.Columns[0], child.Columns[2]);
+			DataRow p = parent.Rows.Add(null, "x");
+			child.Rows.Add(1, 2, p[0]);
+			string sql = new DataManagerBase("", ds).CommitAllDebug();
+			Assert.Contains("UPDATE [C] SET [PId] = @PPKey0 WHERE [A] = 1 AND \n[B] = 2\n", sql);
 		}
 
 		[Fact]

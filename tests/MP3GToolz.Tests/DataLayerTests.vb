@@ -24,8 +24,11 @@ Public Class DataLayerTests
         Assert.Contains("INSERT	[DJMusic] ([FilePath], [Filename], [Title], [Artist]", sql)
         Assert.Contains("VALUES	( N'\Music', N'a.mp3', N'First', default", sql)
         Assert.Contains(", 120, default", sql)
+        ' The debug commit writes nothing, so the changes are accepted here as a real commit does.
+        manager.DataSet.AcceptChanges()
         song.Title = "Second"
         Assert.StartsWith("UPDATE	[DJMusic]" & vbLf & "SET	[Title] = N'Second'" & vbLf & "WHERE	[IncNo] = " & song.IncNo, manager.CommitAllDebug())
+        manager.DataSet.AcceptChanges()
         manager.DataSet.Tables("DJMusic").Rows(0).Delete()
         Assert.StartsWith("DELETE FROM [DJMusic] WHERE [IncNo] = " & song.IncNo, manager.CommitAllDebug())
     End Sub
