@@ -55,8 +55,9 @@ namespace OrmLib
 
 			// An entry is read only if it ends with \r\n, so a last line without a trailing
 			// newline is skipped. The key is the text before the first '=' and the value is the
-			// rest of the line. For example, "a=b=c\r\n" gives key "a" and value "b=c".
-			Regex r = new Regex("(?<key>[^=]*)=(?<value>.*)\\r\\n");
+			// rest of the line. For example, "a=b=c\r\n" gives key "a" and value "b=c". A line
+			// without '=' is skipped.
+			Regex r = new Regex("(?<key>[^=\\r\\n]*)=(?<value>.*)\\r\\n");
 			Match m = r.Match(content);
 			Hashtable configMap = new Hashtable();
 

@@ -28,7 +28,8 @@ namespace OrmLib
 		///<summary>USD Currency Format trims off the leading $ </summary>
 		public static string FormatCurrencyNoDollar(decimal amount)
 		{
-			return FormatCurrency(amount).TrimStart('$');
+			// A negative amount is written as ($1.00), so the sign is not the first character.
+			return FormatCurrency(amount).Replace("$", "");
 		}
 
 		///<summary>Converts a string date to one readable by the rest of the OrmLib</summary>

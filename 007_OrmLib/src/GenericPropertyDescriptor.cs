@@ -39,9 +39,8 @@ internal class GenericPropertyDescriptor : PropertyDescriptor
 
     public override bool IsReadOnly
     {
-        // A property counts as read-only only when it is marked [ReadOnly(true)], whether or not
-        // it has a setter.
-        get { return Attributes.Matches(ReadOnlyAttribute.Yes); }
+        // A property is read-only when it is marked [ReadOnly(true)] or has no setter.
+        get { return Attributes.Matches(ReadOnlyAttribute.Yes) || !componentType.GetProperty(Name).CanWrite; }
     }
 
     public override Type PropertyType

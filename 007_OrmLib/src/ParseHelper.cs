@@ -64,6 +64,11 @@ namespace OrmLib
 						endPos += endTag.Length;
 					}
 				}
+				else
+				{
+					// Without an end tag the text runs to the end of the source.
+					endPos = source.Length;
+				}
 				
 				string retVal = source.Substring(startPos, endPos - startPos);
 				return retVal;

@@ -56,7 +56,8 @@ namespace OrmLib
 			// Queued updates from an earlier run are committed before new rows are claimed.
 			// Otherwise finished rows would still read PROCESSING, and after MaxMinutesToProcess
 			// they would be reset and claimed again.
-			CommitLastBatchToDb();
+			if (!CommitLastBatchToDb())
+				throw new InvalidOperationException("The queued updates in " + BatchUpdate.FullName + " could not be committed.");
 
 			dt = PopulateDataTable();
 		}
@@ -135,13 +136,17 @@ namespace OrmLib
 		{
 			// put a lock around the file read/write operations so they can't step on each other
 			FileProcessingLock.WaitOne(10000,false);
-
-			StreamWriter bw = BatchUpdate.AppendText();
-			bw.WriteLine(sqlUpdate);
-			bw.Flush();
-			bw.Close();
-		
-			FileProcessingLock.ReleaseMutex();
+			try
+			{
+				StreamWriter bw = BatchUpdate.AppendText();
+				bw.WriteLine(sqlUpdate);
+				bw.Flush();
+				bw.Close();
+			}
+			finally
+			{
+				FileProcessingLock.ReleaseMutex();
+			}
 		}
 
 		private DataTable PopulateDataTable()
@@ -268,8 +273,8 @@ namespace OrmLib
 
 		private string FormatDateString ( DateTime d )
 		{
-			// The date text follows the current culture's short date and long time patterns.
-			return d.ToShortDateString()+" "+d.ToLongTimeString();
+			// ISO 8601 text, read alike whatever the culture here or the server's date settings.
+			return d.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture);
 		}
 	}
 }

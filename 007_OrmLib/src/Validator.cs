@@ -11,10 +11,9 @@ namespace OrmLib
     public class Validator
     {
         /// <summary>
-        /// The pattern is not anchored. Any stripped input that contains 13 consecutive digits
-        /// matches.
+        /// The whole stripped input must be 13 to 16 digits.
         /// </summary>
-        private static Regex r = new Regex(@"\d{13,16}");
+        private static Regex r = new Regex(@"^\d{13,16}$");
         /// <summary>
         /// Allowed characters are '*', '-', '_', '!' and word characters, 6 to 30 of them.
         /// </summary>

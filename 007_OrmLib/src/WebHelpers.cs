@@ -150,6 +150,7 @@ namespace OrmLib
 			else if ( c is DropDownList )
 			{
 				DropDownList d = (DropDownList)c;
+				d.ClearSelection();
 				foreach(ListItem l in d.Items)
 				{
 					if ( l.Value == value ) 

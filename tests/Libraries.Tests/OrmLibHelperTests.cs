@@ -68,6 +68,8 @@ namespace Libraries.Tests
 		{
 			Assert.True(Validator.ValidateCreditCard("4111 1111-1111 1111"));
 			Assert.False(Validator.ValidateCreditCard("4111 1111"));
+			Assert.False(Validator.ValidateCreditCard("no 4111111111111 card"));
+			Assert.False(Validator.ValidateCreditCard("41111111111111111111"));
 			StringDictionary lang = new StringDictionary();
 			lang["Error.InvalidPassword"] = "invalid";
 			lang["Error.SelectPasswordsNotMatch"] = "differ";
@@ -86,6 +88,7 @@ namespace Libraries.Tests
 		{
 			Assert.Equal("$1,234.50", Formatter.FormatCurrency(1234.5m));
 			Assert.Equal("1,234.50", Formatter.FormatCurrencyNoDollar(1234.5m));
+			Assert.Equal("(1,234.50)", Formatter.FormatCurrencyNoDollar(-1234.5m));
 			Assert.Equal("00107F", Formatter.ToHex(new byte[] { 0, 16, 127 }));
 		}
 
@@ -96,6 +99,7 @@ namespace Libraries.Tests
 			Assert.Equal("joe@example.com", ParseHelper.ToEmail("joe", "example.com"));
 			Assert.Equal("x", ParseHelper.ExtractTextBetween("a<b>x</b>", "<b>", "</b>", false));
 			Assert.Equal("<b>x</b>", ParseHelper.ExtractTextBetween("a<b>x</b>", "<b>", "</b>", true));
+			Assert.Equal("x", ParseHelper.ExtractTextBetween("a<b>x", "<b>", "</b>", false));
 			StringDictionary parms = ParseHelper.ParseQueryString("a=1&b=&A=2&c");
 			Assert.Equal("1", parms["a"]);
 			Assert.Equal("", parms["b"]);
@@ -126,13 +130,13 @@ namespace Libraries.Tests
 			try
 			{
 				string file = Path.Combine(dir, "a.txt");
-				FileTools.OverwriteFile(file, "a=b=c\r\nd=e\r\nlast=x");
+				FileTools.OverwriteFile(file, "a=b=c\r\n\r\nnote\r\nd=e\r\nlast=x");
 				Hashtable map = FileTools.ToConfigMap(file);
 				Assert.Equal("b=c", map["a"]);
 				Assert.Equal("e", map["d"]);
 				Assert.Equal(2, map.Count);
 				FileTools.CreateFileNoOverWrite(file, "other");
-				Assert.Equal("a=b=c\r\nd=e\r\nlast=x", FileTools.ToString(file));
+				Assert.Equal("a=b=c\r\n\r\nnote\r\nd=e\r\nlast=x", FileTools.ToString(file));
 				FileTools.OverwriteFile(file, new byte[] { 1, 2 });
 				Assert.Equal(new byte[] { 1, 2 }, FileTools.ToByteArray(file));
 				FileTools.OverwriteFile(file, "one,startswith\r\n\r\ntwo,\n");
@@ -177,6 +181,56 @@ namespace Libraries.Tests
 			Assert.Equal("Two", list.SelectedItem.Text);
 			Hashtable selected = WebHelpers.GetSelectionsHash(list.Items);
 			Assert.True(selected.ContainsKey("2") && selected.Count == 1);
+			Page page = new Page();
+			list.ID = "numbers";
+			page.Controls.Add(list);
+			WebHelpers.PopulateControlSelections(page, "numbers", "1");
+			selected = WebHelpers.GetSelectionsHash(list.Items);
+			Assert.True(selected.ContainsKey("1") && selected.Count == 1);
+		}
+	
+		[Fact]
+		public void PropertyDescriptorReportsAPropertyWithoutSetterReadOnly()
+		{
+			MethodInfo get = typeof(DataManagerBase).Assembly.GetType("OrmLib.GenericPropertyDescriptor").GetMethod("GetProperty", BindingFlags.NonPublic | BindingFlags.Static);
+			Assert.True(((PropertyDescriptor)get.Invoke(null, new object[] { typeof(Email).GetProperty("PathPart") })).IsReadOnly);
+		}
+
+		static void Set(object o, string field, object value)
+		{
+			o.GetType().GetField(field, BindingFlags.NonPublic | BindingFlags.Instance).SetValue(o, value);
+		}
+
+		[Fact]
+		public void SqlBatchProcessorQueuesInvariantDatesAndReleasesItsLock()
+		{
+			// No server here, so the processor is made without its constructor's database calls.
+			SqlBatchProcessor processor = (SqlBatchProcessor)System.Runtime.Serialization.FormatterServices.GetUninitializedObject(typeof(SqlBatchProcessor));
+			Mutex mutex = new Mutex();
+			string dir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
+			Directory.CreateDirectory(dir);
+			try
+			{
+				Set(processor, "FileProcessingLock", mutex);
+				Set(processor, "TableName", "Jobs");
+				Set(processor, "BatchStatusColumnName", "Status");
+				Set(processor, "BatchUpdate", new FileInfo(Path.Combine(dir, "Jobs.batch")));
+				DataTable t = new DataTable();
+				t.Columns.Add("Status", typeof(string));
+				t.Columns.Add("DateProcessed", typeof(DateTime));
+				t.Columns.Add("ID", typeof(int));
+				DataRow r = t.Rows.Add("DONE", new DateTime(2004, 5, 23, 14, 25, 10), 3);
+				InFinnish(() => processor.UpdateRecord(r));
+				Assert.Contains("DateProcessed = '2004-05-23T14:25:10'", File.ReadAllText(Path.Combine(dir, "Jobs.batch")));
+				Set(processor, "BatchUpdate", new FileInfo(Path.Combine(dir, "missing", "Jobs.batch")));
+				Assert.ThrowsAny<IOException>(() => processor.UpdateRecord(r));
+				bool free = false;
+				Thread other = new Thread(() => { free = mutex.WaitOne(0); if (free) mutex.ReleaseMutex(); });
+				other.Start();
+				other.Join();
+				Assert.True(free);
+			}
+			finally { Directory.Delete(dir, true); }
 		}
 	}
 }
