@@ -112,7 +112,7 @@ internal partial class Module {
     /// zero.
     /// </summary>
     [SuppressUnmanagedCodeSecurity]
-    [DllImport("kernel32.dll", CallingConvention = CallingConvention.Cdecl, PreserveSig = true, CharSet = CharSet.Unicode, ExactSpelling = true)]
+    [DllImport("kernel32.dll", CallingConvention = CallingConvention.StdCall, PreserveSig = true, CharSet = CharSet.Unicode, ExactSpelling = true)]
     public static extern unsafe int MultiByteToWideChar(uint param0, uint param1, sbyte* param2, int param3, ushort* param4, int param5);
 
     [SuppressUnmanagedCodeSecurity]
@@ -120,7 +120,7 @@ internal partial class Module {
     public static extern uint GetConsoleCP();
 
     [SuppressUnmanagedCodeSecurity]
-    [DllImport("kernel32.dll", CallingConvention = CallingConvention.Cdecl, PreserveSig = true, CharSet = CharSet.Unicode, ExactSpelling = true)]
+    [DllImport("kernel32.dll", CallingConvention = CallingConvention.StdCall, PreserveSig = true, CharSet = CharSet.Unicode, ExactSpelling = true)]
     public static extern unsafe int WideCharToMultiByte(uint param0, uint param1, ushort* param2, int param3, sbyte* param4, int param5, sbyte* param6, int* param7);
 
     [SuppressUnmanagedCodeSecurity]
