@@ -50,9 +50,10 @@ Public Class VisCircle
         Dim curPeyb As Integer = GraphHeight - 20
         Dim curPexb As Integer = GraphWidth - 140
 
-        level = Bass.BASS_ChannelGetLevel(StreamID)
+        level = Math.Max(Bass.BASS_ChannelGetLevel(StreamID), 0)
         ' BASS packs the left level in the low word and the right in the high word, each 0 to
-        ' 32768. Dividing by 256 gives 0 to 128, the pixel length of a meter bar.
+        ' 32768. Dividing by 256 gives 0 to 128, the pixel length of a meter bar. A channel that
+        ' is not playing returns -1, taken as silence.
         Left = Bass.GetLoWord(level) / 256
         Right = Bass.GetHiWord(level) / 256
 
@@ -121,8 +122,9 @@ Public Class VisCircle
         Dim R As New Random(System.DateTime.Now.Millisecond)
 
         ' 32768 / 128 - 1 gives -1 to 255. Silence gives -1, so it is clamped to 0 below. The
-        ' value is both the alpha and the diameter.
-        level = CInt(Bass.GetLoWord(Bass.BASS_ChannelGetLevel(StreamID)) / 128) - 1
+        ' value is both the alpha and the diameter. The -1 of a channel that is not playing is
+        ' taken as silence.
+        level = CInt(Bass.GetLoWord(Math.Max(Bass.BASS_ChannelGetLevel(StreamID), 0)) / 128) - 1
 
         If level < 0 Then
             level = 0
@@ -153,10 +155,11 @@ Public Class VisCircle
         Dim PinkPen As New Pen(Color.Pink, 2)
         Dim buffer() As Short = New Short(GraphWidth * 2) {}
         Dim WhiteSide As Boolean = False
-        ' Samples alternate between the white and pink traces through WhiteSide.
+        ' Samples alternate between the white and pink traces through WhiteSide. ch is the byte
+        ' count returned, ch / 2 samples.
         ch = Bass.BASS_ChannelGetData(StreamID, buffer(0), GraphWidth * 2)
 
-        For c = 0 To ch - 1
+        For c = 0 To ch \ 2 - 1
             WhiteSide = Not WhiteSide
             If WhiteSide = True Then
                 ' Maps a signed 16-bit sample onto 0 to half the height. Zero lands near a quarter

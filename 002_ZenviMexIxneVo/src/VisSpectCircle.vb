@@ -52,9 +52,10 @@ Public Class VisSpectCircle
         Dim curPeyb As Integer = GraphHeight - 20
         Dim curPexb As Integer = GraphWidth - 140
 
-        level = Bass.BASS_ChannelGetLevel(StreamID)
+        level = Math.Max(Bass.BASS_ChannelGetLevel(StreamID), 0)
         ' Low word is the left level and high word the right, each 0 to 32768. Dividing by 256
-        ' gives 0 to 128 pixels. Option Strict requires the CInt.
+        ' gives 0 to 128 pixels. Option Strict requires the CInt. A channel that is not playing
+        ' returns -1, taken as silence.
         Left = CInt(Bass.GetLoWord(level) / 256)
         Right = CInt(Bass.GetHiWord(level) / 256)
 
@@ -122,7 +123,8 @@ Public Class VisSpectCircle
         Dim R As New Random(System.DateTime.Now.Millisecond)
 
         ' Gives -1 to 255, used both as alpha and as diameter. Silence gives -1, hence the clamp.
-        level = CInt(Bass.GetLoWord(Bass.BASS_ChannelGetLevel(StreamID)) / 128) - 1
+        ' The -1 of a channel that is not playing is taken as silence.
+        level = CInt(Bass.GetLoWord(Math.Max(Bass.BASS_ChannelGetLevel(StreamID), 0)) / 128) - 1
 
         If level < 0 Then
             level = 0
@@ -153,9 +155,10 @@ Public Class VisSpectCircle
         Dim PinkPen As New Pen(Color.Pink, 2)
         Dim buffer() As Short = New Short(GraphWidth * 2) {}
         Dim WhiteSide As Boolean = False
+        ' ch is the byte count returned, ch / 2 samples.
         ch = Bass.BASS_ChannelGetData(StreamID, buffer(0), GraphWidth * 2)
 
-        For c = 0 To ch - 1
+        For c = 0 To ch \ 2 - 1
             ' Alternate samples feed the white and pink traces.
             WhiteSide = Not WhiteSide
             If WhiteSide = True Then

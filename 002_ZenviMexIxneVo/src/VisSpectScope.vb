@@ -88,10 +88,10 @@ Public Class VisSpectScope
         vBottom = GraphHeight - 20
         vRight = GraphWidth - 140
 
-        Level = Bass.BASS_ChannelGetLevel(StreamID)
+        Level = Math.Max(Bass.BASS_ChannelGetLevel(StreamID), 0)
         ' BASS_ChannelGetLevel packs the left level in the low word and the right in the high
         ' word, each 0..32768. Dividing by 256 maps that onto the 128 px gauge, so 16384
-        ' becomes 64 px.
+        ' becomes 64 px. A channel that is not playing returns -1, taken as silence.
         LeftLevel = Bass.GetLoWord(Level) / 256
         RightLevel = Bass.GetHiWord(Level) / 256
 
@@ -148,8 +148,9 @@ Public Class VisSpectScope
         Dim pRight As Integer = 0
         Dim Rnd As New Random(Now.Millisecond)
         ' Dividing 0..32768 by 128 and subtracting 1 gives 0..255, which fits the alpha
-        ' channel. The clamp covers silence, which would give -1.
-        pRight = CInt(Bass.GetLoWord(Bass.BASS_ChannelGetLevel(StreamID)) / 128) - 1
+        ' channel. The clamp covers silence, which would give -1. The -1 of a channel that is not
+        ' playing is taken as silence.
+        pRight = CInt(Bass.GetLoWord(Math.Max(Bass.BASS_ChannelGetLevel(StreamID), 0)) / 128) - 1
         If pRight < 0 Then pRight = 0
         z.Color = Color.FromArgb(pRight, Rnd.Next(50, 255), Rnd.Next(50, 255), Rnd.Next(50, 255))
         z.Width = CInt(pRight / 14)
@@ -172,15 +173,16 @@ Public Class VisSpectScope
         Dim FirstPace As Boolean = False
         Dim pRight As Integer = 0
         Dim Rnd As New Random(Now.Millisecond)
-        ' BASS returns -1 on error, and then the loop below does not run.
+        ' BASS returns -1 on error, and then the loop below does not run. Otherwise numRead is
+        ' the byte count, numRead / 2 samples.
         Dim numRead As Integer = Bass.BASS_ChannelGetData(StreamID, buffer(0), GraphWidth * 2)
 
-        For i As Integer = 0 To numRead - 1
+        For i As Integer = 0 To numRead \ 2 - 1
             ' Samples alternate. For a stereo stream the even ones go to the upper trace and
             ' the odd ones to the lower.
             FirstPace = Not FirstPace
 
-            pRight = CInt(Bass.GetLoWord(Bass.BASS_ChannelGetLevel(StreamID)) / 128) - 1
+            pRight = CInt(Bass.GetLoWord(Math.Max(Bass.BASS_ChannelGetLevel(StreamID), 0)) / 128) - 1
             If pRight < 0 Then pRight = 0
             z.Color = Color.FromArgb(pRight, Rnd.Next(50, 255), Rnd.Next(50, 255), Rnd.Next(50, 255))
             z.Width = CInt(pRight / 14)

@@ -69,12 +69,11 @@ Public Class Visualizations
             Return _StreamID
         End Get
         Set(ByVal Value As Integer)
+            ' A new stream moves on to the next of the visualizations 0 to 2.
             If _StreamID <> Value Then
                 VisNumber += 1
-                If VisNumber = 4 Then VisNumber = 0
+                If VisNumber = 3 Then VisNumber = 0
             End If
-            ' After any assignment VisNumber ends at 3, whatever the steps above produced.
-            VisNumber = 3
             _StreamID = Value
         End Set
     End Property
@@ -240,9 +239,9 @@ Public Class Visualizations
 
         left = False
         ' The length is in bytes: 700 bytes of 16-bit interleaved stereo. l receives the byte
-        ' count actually returned.
+        ' count actually returned, which holds l / 2 samples.
         l = Bass.BASS_ChannelGetData(_StreamID, buffer(0), GraphWidth * 2)
-        For i = 0 To l - 1
+        For i = 0 To l \ 2 - 1
             ' Samples alternate left, right. Starting from False makes index 0 the left channel.
             left = Not left
             If left Then
@@ -289,7 +288,8 @@ Public Class Visualizations
         Dim p As New Pen(Color.Azure, 2)
         Dim p2 As New Pen(Color.BlueViolet, 2)
 
-        level = Bass.BASS_ChannelGetLevel(_StreamID)
+        ' A channel that is not playing returns -1, taken as silence.
+        level = Math.Max(Bass.BASS_ChannelGetLevel(_StreamID), 0)
         ' Level words range from 0 to 32768, so dividing by 256 gives 0 to 128, the inner width of
         ' each meter.
         Left = Bass.GetLoWord(level) / 256
@@ -339,7 +339,8 @@ Public Class Visualizations
         Dim l As Integer
 
         rnd = New Random(Now.Millisecond)
-        ' 1000 bytes fit in the 701-element Short buffer, which holds 1402 bytes.
+        ' 1000 bytes fit in the 701-element Short buffer, which holds 1402 bytes. l bytes are
+        ' l / 2 samples.
         l = 1000
         l = Bass.BASS_ChannelGetData(_StreamID, buffer(0), l)
         ' The left trace gets a random offset of 0 to 134. The right trace below gets 68 to 201.
@@ -347,7 +348,7 @@ Public Class Visualizations
         rnd = New Random(Now.Millisecond)
         p.Color = Color.FromArgb(rnd.Next(15, 255), rnd.Next(50, 255), rnd.Next(50, 255), rnd.Next(50, 255))
         p.Width = rnd.Next(1, 7)
-        For i = 0 To l - 1 Step 2
+        For i = 0 To l \ 2 - 1 Step 2
             y1 = CInt((buffer(i) + 32768) / 65535 * (GraphHeight / 2))
             x = CInt(GraphWidth * i * 2 / l)
             graph.DrawLine(p, x, Y + y1, x + 1, Y + y1 + 1)
@@ -356,7 +357,7 @@ Public Class Visualizations
         rnd = New Random(Now.Millisecond)
         p2.Color = Color.FromArgb(rnd.Next(15, 255), rnd.Next(50, 255), rnd.Next(50, 255), rnd.Next(50, 255))
         p2.Width = rnd.Next(1, 7)
-        For i = 1 To l - 1 Step 2
+        For i = 1 To l \ 2 - 1 Step 2
             y1 = CInt((buffer(i) + 32768) / 65535 * (GraphHeight / 2))
             x = CInt(GraphWidth * i / 500)
             graph.DrawLine(p2, x, Y + y1, x + 1, Y + y1 + 1)
@@ -383,8 +384,8 @@ Public Class Visualizations
         yy = 0
         rnd = New Random(Now.Millisecond)
         ' Scales the 0..32768 level to 0..255 so it can serve as alpha, which Color.FromArgb
-        ' requires to stay within 0 to 255.
-        yy = Bass.GetLoWord(Bass.BASS_ChannelGetLevel(_StreamID)) / 128 - 1
+        ' requires to stay within 0 to 255. The -1 of a channel that is not playing is silence.
+        yy = Bass.GetLoWord(Math.Max(Bass.BASS_ChannelGetLevel(_StreamID), 0)) / 128 - 1
         If yy < 0 Then yy = 0
         p.Color = Color.FromArgb(yy, rnd.Next(50, 255), rnd.Next(50, 255), rnd.Next(50, 255))
         ' Pen width grows to about 18 at full level, and the circle of diameter yy is centred on

@@ -224,11 +224,12 @@ namespace Un4seen.BassLib21
         public static int GetLoWord(int value) { return value & 0xFFFF; }
         public static int GetHiWord(int value) { return (value >> 16) & 0xFFFF; }
 
-        // Peak of each side over the 20 ms at the position, scaled by the volume: left in the low word.
+        // Peak of each side over the 20 ms at the position, scaled by the volume: left in the low word;
+        // -1 (BASS_ERROR_NOPLAY) when the channel is not playing.
         public static int BASS_ChannelGetLevel(int handle)
         {
             var c = Get(handle); if (c == null) return -1;
-            if (BASS_ChannelIsActive(handle) != BASS_ACTIVE.BASS_ACTIVE_PLAYING) return 0;
+            if (BASS_ChannelIsActive(handle) != BASS_ACTIVE.BASS_ACTIVE_PLAYING) { err = (int)Bass_ErrorCodes.BASS_ERROR_NOPLAY; return -1; }
             var r = c.T; int l = 0, rt = 0;
             for (long i = r.Pos; i + 3 < r.Pcm.Length && i < r.Pos + 882 * 4; i += 4)
             {

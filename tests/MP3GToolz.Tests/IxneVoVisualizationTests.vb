@@ -17,15 +17,26 @@ Public Class IxneVoVisualizationTests
         Return seen.Count
     End Function
 
-    ''' <summary>Plays a tone on the BASS stand-in and hands its stream to the test.</summary>
-    Private Shared Sub OnPlayingTone(ByVal test As Action(Of Integer))
+    ''' <summary>Whether the colour shows left of x 200, where no level meter is drawn.</summary>
+    Private Shared Function Shows(ByVal img As Image, ByVal c As Color) As Boolean
+        Dim bmp As New Bitmap(img)
+        For x As Integer = 0 To 199
+            For y As Integer = 0 To bmp.Height - 1
+                If bmp.GetPixel(x, y).ToArgb() = c.ToArgb() Then Return True
+            Next
+        Next
+        Return False
+    End Function
+
+    ''' <summary>Plays a tone on the BASS stand-in and hands its player to the test.</summary>
+    Private Shared Sub OnPlayingTone(ByVal test As Action(Of iFilePlayer))
         Using t As New IxneVoTempDir
             FilePlayerFactory.InitBass()
             Dim p As iFilePlayer = FilePlayerFactory.OpenFile(t.Audio("vis.wav", 10, 0, 10))
             p.Load()
             p.Play()
             Try
-                test(p.StreamID)
+                test(p)
             Finally
                 p.Stop()
                 p.Close()
@@ -44,36 +55,47 @@ Public Class IxneVoVisualizationTests
 
     <Fact>
     Public Sub EachVisualizationDrawsTheStreamAndStops()
-        OnPlayingTone(Sub(stream)
-                          For Each v As VisualizationBase In {New VisCircle, New VisSpectScope, New VisSpectCircle}
-                              Dim pb As New PictureBox
-                              v.StreamID = stream
-                              v.VideoOutput = pb
-                              v.Start()
-                              Thread.Sleep(500)
-                              v.Stop()
-                              Thread.Sleep(200)
-                              Assert.True(Colours(pb.Image) > 1, v.GetType().Name)
-                              pb.Image = Nothing
-                              Thread.Sleep(300)
-                              Assert.Null(pb.Image) ' no frames after Stop
+        OnPlayingTone(Sub(player)
+                          For Each paused As Boolean In {False, True}
+                              If paused Then player.Pause() ' the level then reads -1
+                              For Each v As VisualizationBase In {New VisCircle, New VisSpectScope, New VisSpectCircle}
+                                  Dim pb As New PictureBox
+                                  v.StreamID = player.StreamID
+                                  v.VideoOutput = pb
+                                  v.Start()
+                                  Thread.Sleep(500)
+                                  v.Stop()
+                                  Thread.Sleep(200)
+                                  Assert.True(pb.Image IsNot Nothing AndAlso (paused OrElse Colours(pb.Image) > 1), v.GetType().Name & If(paused, " paused", ""))
+                                  pb.Image = Nothing
+                                  Thread.Sleep(300)
+                                  Assert.Null(pb.Image) ' no frames after Stop
+                              Next
                           Next
                       End Sub)
     End Sub
 
     <Fact>
     Public Sub VisualizationsHandsFramesToItsOutputUntilStopped()
-        OnPlayingTone(Sub(stream)
+        OnPlayingTone(Sub(player)
                           Dim v As New Visualizations
                           Dim pb As New PictureBox
-                          v.StreamID = stream
                           v.VideoOutput = pb
-                          Dim th As New Thread(AddressOf v.Start)
-                          th.Start()
-                          Thread.Sleep(500)
-                          v.Stop()
-                          Assert.True(th.Join(1000))
-                          Assert.Equal(1, Colours(pb.Image)) ' only the black background
+                          ' Each new stream moves on to the next visualization: after 0, 4 and 3 other
+                          ' streams the tone gets visualizations 2, 1 and (paused) 2.
+                          For Each others As Integer In {0, 4, 3}
+                              For i As Integer = 1 To others
+                                  v.StreamID = -i
+                              Next
+                              If others = 3 Then player.Pause()
+                              v.StreamID = player.StreamID
+                              Dim th As New Thread(AddressOf v.Start)
+                              th.Start()
+                              Thread.Sleep(500)
+                              v.Stop()
+                              Assert.True(th.Join(1000))
+                              Assert.True(Shows(pb.Image, Color.Pink), "after " & others & " other streams") ' the lower scope trace
+                          Next
                       End Sub)
     End Sub
 
