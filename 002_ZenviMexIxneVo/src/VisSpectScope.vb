@@ -4,7 +4,7 @@ Imports System.Threading
 
 ''' <summary>
 ''' Draws a 1024-bin FFT bar graph with two stereo oscilloscope traces on one bitmap, redrawn on
-''' a background thread and pushed to the preview and output picture boxes.
+''' a background thread; copies of it are pushed to the preview and output picture boxes.
 ''' </summary>
 Public Class VisSpectScope
     Inherits VisualizationBase
@@ -214,25 +214,40 @@ Public Class VisSpectScope
     End Sub
 
     ''' <summary>
-    ''' Both boxes get the same bitmap. Each assignment has its own Try, so a failure on the
-    ''' preview still lets the output update.
+    ''' Each box gets its own copy of the bitmap. Each assignment has its own Try, so a failure on
+    ''' the preview still lets the output update.
     ''' </summary>
     Private Sub RenderOutput()
         Try
             If VideoPreview IsNot Nothing Then
-                CType(VideoPreview, PictureBox).Image = bit
+                ShowFrame(CType(VideoPreview, PictureBox))
             End If
         Catch ex As Exception
 
         End Try
         Try
             If VideoOutput IsNot Nothing Then
-                CType(VideoOutput, PictureBox).Image = bit
+                ShowFrame(CType(VideoOutput, PictureBox))
             End If
         Catch ex As Exception
 
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Hands the control a copy of the frame on the control's own thread, so the next frame is drawn
+    ''' into bit while the control paints the copy. The copy it showed before is disposed.
+    ''' </summary>
+    Private Sub ShowFrame(ByVal pb As PictureBox)
+        Dim frame As Image = CType(bit.Clone(), Image)
+        frame.Tag = Me
+        Dim show As MethodInvoker = Sub()
+                                        Dim old As Image = pb.Image
+                                        pb.Image = frame
+                                        If old IsNot Nothing AndAlso old.Tag Is Me Then old.Dispose()
+                                    End Sub
+        If pb.InvokeRequired Then pb.BeginInvoke(show) Else show()
     End Sub
 
     Private Function Sqrt(ByVal num As Double) As Double

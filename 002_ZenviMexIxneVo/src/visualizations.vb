@@ -4,8 +4,8 @@ Imports System, System.Data
 Imports System.Drawing.Drawing2D
 
 ''' <summary>
-''' Draws visualizations of the BASS channel in StreamID into a single 350x270 bitmap, which Start
-''' hands to the preview and output controls each frame.
+''' Draws visualizations of the BASS channel in StreamID into a single 350x270 bitmap, a copy of
+''' which Start hands to the preview and output controls each frame.
 ''' </summary>
 Public Class Visualizations
     Dim _CancelFlag As Boolean = False
@@ -34,7 +34,7 @@ Public Class Visualizations
     Dim GraphWidth As Integer = 350
     Dim GraphHeight As Integer = 270
     ''' <summary>
-    ''' The same bitmap object is drawn on in place and assigned to both controls every frame.
+    ''' The same bitmap object is drawn on in place every frame; the controls get copies of it.
     ''' </summary>
     Dim bit As New Bitmap(GraphWidth, GraphHeight)
     Dim graph As Graphics = Graphics.FromImage(bit)
@@ -403,6 +403,20 @@ Public Class Visualizations
         End Try
     End Sub
     ''' <summary>
+    ''' Hands the control a copy of the frame on the control's own thread, so the next frame is drawn
+    ''' into bit while the control paints the copy. The copy it showed before is disposed.
+    ''' </summary>
+    Private Sub ShowFrame(ByVal pb As PictureBox)
+        Dim frame As Image = bit.Clone()
+        frame.Tag = Me
+        Dim show As MethodInvoker = Sub()
+                                        Dim old As Image = pb.Image
+                                        pb.Image = frame
+                                        If old IsNot Nothing AndAlso old.Tag Is Me Then old.Dispose()
+                                    End Sub
+        If pb.InvokeRequired Then pb.BeginInvoke(show) Else show()
+    End Sub
+    ''' <summary>
     ''' Blocks the calling thread in a loop until Stop sets the cancel flag.
     ''' </summary>
     Public Overridable Sub Start()
@@ -459,12 +473,12 @@ Public Class Visualizations
                     Try
                         ' Only a PictureBox can show the frame. Other control types fail the cast
                         ' and are skipped.
-                        If _VideoPreview IsNot Nothing Then CType(_VideoPreview, PictureBox).Image = bit
+                        If _VideoPreview IsNot Nothing Then ShowFrame(CType(_VideoPreview, PictureBox))
                     Catch ex As Exception
 
                     End Try
                     Try
-                        If _VideoOutput IsNot Nothing Then CType(_VideoOutput, PictureBox).Image = bit
+                        If _VideoOutput IsNot Nothing Then ShowFrame(CType(_VideoOutput, PictureBox))
                     Catch ex As Exception
 
                     End Try

@@ -99,4 +99,36 @@ Public Class IxneVoVisualizationTests
                       End Sub)
     End Sub
 
+    <Fact>
+    Public Sub FramesReachTheControlOnItsThreadAsNewImages()
+        OnPlayingTone(Sub(player)
+                          Using f As New Form
+                              Dim pb As New PictureBox
+                              f.Controls.Add(pb)
+                              f.Show()
+                              Dim ui As Thread = Thread.CurrentThread
+                              Dim offThread As Boolean = False
+                              AddHandler pb.Invalidated, Sub() offThread = offThread OrElse Thread.CurrentThread IsNot ui
+                              For Each v As Object In {New VisCircle, New VisSpectScope, New VisSpectCircle, New Visualizations}
+                                  Application.DoEvents()
+                                  pb.Image = Nothing
+                                  v.StreamID = player.StreamID
+                                  v.VideoOutput = pb
+                                  Dim th As New Thread(Sub() v.Start())
+                                  th.Start()
+                                  Dim frames As New HashSet(Of Image)
+                                  For i As Integer = 1 To 50
+                                      Application.DoEvents()
+                                      If pb.Image IsNot Nothing Then frames.Add(pb.Image)
+                                      Thread.Sleep(10)
+                                  Next
+                                  v.Stop()
+                                  Assert.True(th.Join(1000))
+                                  Assert.False(offThread, v.GetType().Name)
+                                  Assert.True(frames.Count > 1, v.GetType().Name) ' a shown frame is not drawn on again
+                              Next
+                          End Using
+                      End Sub)
+    End Sub
+
 End Class
