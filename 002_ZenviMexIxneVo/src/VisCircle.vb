@@ -202,6 +202,8 @@ Public Class VisCircle
 
         ' The spectrum is drawn only while the channel is playing.
         If Bass.BASS_ChannelIsActive(StreamID) <> Bass.BASS_ACTIVE.ACTIVE_PLAYING Then
+            WhitePen.Dispose()
+            PinkPen.Dispose()
             Exit Sub
         End If
 
@@ -301,10 +303,10 @@ Public Class VisCircle
     Public Overrides Sub [Stop]()
 
         If _thSubThread Is Nothing Then Exit Sub
-        ' Waits while the thread still reports AbortRequested, then drops the reference so Start
-        ' can create a new thread.
+        ' Waits for the loop thread to end, then drops the reference so Start can create a new
+        ' thread.
         MyBase.Stop()
-        While _thSubThread.ThreadState = System.Threading.ThreadState.AbortRequested
+        While Not _thSubThread.Join(10)
             Debug.WriteLine("DetectCuePoints() Stop: " & Environment.TickCount)
         End While
         _thSubThread = Nothing

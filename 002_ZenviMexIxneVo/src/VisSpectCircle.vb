@@ -200,6 +200,8 @@ Public Class VisSpectCircle
 
         ' With no playing channel the frame keeps only the black background and the circle.
         If Bass.BASS_ChannelIsActive(StreamID) <> Bass.BASS_ACTIVE.ACTIVE_PLAYING Then
+            WhitePen.Dispose()
+            PinkPen.Dispose()
             Exit Sub
         End If
 
@@ -300,10 +302,10 @@ Public Class VisSpectCircle
     Public Overrides Sub [Stop]()
 
         If _thSubThread Is Nothing Then Exit Sub
-        ' After the base Stop, waits out any pending abort. Clearing the field then lets Start run
-        ' again.
+        ' After the base Stop, waits for the loop thread to end. Clearing the field then lets
+        ' Start run again.
         MyBase.Stop()
-        While _thSubThread.ThreadState = System.Threading.ThreadState.AbortRequested
+        While Not _thSubThread.Join(10)
             Debug.WriteLine("DetectCuePoints() Stop: " & Environment.TickCount)
         End While
         _thSubThread = Nothing

@@ -68,6 +68,9 @@ Public Class VisSpectScope
                 z = Nothing
                 zb = Nothing
             End Try
+        Else
+            z.Dispose()
+            zb.Dispose()
         End If
     End Sub
 
@@ -280,10 +283,9 @@ Public Class VisSpectScope
 
     Public Overrides Sub [Stop]()
         If _thSubThread IsNot Nothing Then
-            ' Only sets the cancel flag. The loop may still be in its last sleep or frame when
-            ' this returns.
+            ' Sets the cancel flag, then waits for the loop to finish its last sleep or frame.
             MyBase.[Stop]()
-            While _thSubThread.ThreadState = System.Threading.ThreadState.AbortRequested
+            While Not _thSubThread.Join(10)
                 Debug.WriteLine("DetectCuePoints() Stop: " & Environment.TickCount.ToString)
             End While
             _thSubThread = Nothing

@@ -105,7 +105,7 @@ Public Class Visualizations
         Dim fft(1023) As Single
         Dim b0 As Integer
 
-        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then Exit Sub
+        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then p.Dispose() : p2.Dispose() : Exit Sub
         Bass.BASS_ChannelGetData(_StreamID, fft(0), &H80000001)
         ' With GraphWidth 350 and step 4, x runs from 0 to 348, giving 88 bars. The highest index
         ' read is 349, inside the 1024-element buffer.
@@ -137,7 +137,7 @@ Public Class Visualizations
         Dim fft(1023) As Single
         Dim b0 As Integer
 
-        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then Exit Sub
+        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then p.Dispose() : p2.Dispose() : Exit Sub
         Bass.BASS_ChannelGetData(_StreamID, fft(0), &H80000001)
         ' Step 8 gives 44 wider bars, with x from 0 to 344.
         For x As Integer = 0 To GraphWidth Step sSize * 2
@@ -168,7 +168,7 @@ Public Class Visualizations
 
         Dim x As Integer = 0
         yy = 0
-        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then Exit Sub
+        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then p.Dispose() : Exit Sub
         Bass.BASS_ChannelGetData(_StreamID, fft(0), &H80000001)
         rnd = New Random(Now.Millisecond)
         For x = 0 To GraphWidth Step sSize
@@ -210,7 +210,7 @@ Public Class Visualizations
         Dim b0 As Integer
         Dim barHeight As Integer
 
-        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then Exit Sub
+        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then p.Dispose() : p2.Dispose() : Exit Sub
         Bass.BASS_ChannelGetData(_StreamID, fft(0), &H80000001)
         For x As Integer = 0 To GraphWidth Step sSize
             barHeight = Sqrt(fft(x + 1)) * 3 * GraphHeight
