@@ -50,9 +50,10 @@ Public Class VisCircle
         Dim curPeyb As Integer = GraphHeight - 20
         Dim curPexb As Integer = GraphWidth - 140
 
-        level = Bass.BASS_ChannelGetLevel(StreamID)
+        level = Math.Max(Bass.BASS_ChannelGetLevel(StreamID), 0)
         ' BASS packs the left level in the low word and the right in the high word, each 0 to
-        ' 32768. Dividing by 256 gives 0 to 128, the pixel length of a meter bar.
+        ' 32768. Dividing by 256 gives 0 to 128, the pixel length of a meter bar. A channel that
+        ' is not playing returns -1, taken as silence.
         Left = Bass.GetLoWord(level) / 256
         Right = Bass.GetHiWord(level) / 256
 
@@ -121,8 +122,9 @@ Public Class VisCircle
         Dim R As New Random(System.DateTime.Now.Millisecond)
 
         ' 32768 / 128 - 1 gives -1 to 255. Silence gives -1, so it is clamped to 0 below. The
-        ' value is both the alpha and the diameter.
-        level = CInt(Bass.GetLoWord(Bass.BASS_ChannelGetLevel(StreamID)) / 128) - 1
+        ' value is both the alpha and the diameter. The -1 of a channel that is not playing is
+        ' taken as silence.
+        level = CInt(Bass.GetLoWord(Math.Max(Bass.BASS_ChannelGetLevel(StreamID), 0)) / 128) - 1
 
         If level < 0 Then
             level = 0
@@ -153,10 +155,11 @@ Public Class VisCircle
         Dim PinkPen As New Pen(Color.Pink, 2)
         Dim buffer() As Short = New Short(GraphWidth * 2) {}
         Dim WhiteSide As Boolean = False
-        ' Samples alternate between the white and pink traces through WhiteSide.
+        ' Samples alternate between the white and pink traces through WhiteSide. ch is the byte
+        ' count returned, ch / 2 samples.
         ch = Bass.BASS_ChannelGetData(StreamID, buffer(0), GraphWidth * 2)
 
-        For c = 0 To ch - 1
+        For c = 0 To ch \ 2 - 1
             WhiteSide = Not WhiteSide
             If WhiteSide = True Then
                 ' Maps a signed 16-bit sample onto 0 to half the height. Zero lands near a quarter
@@ -199,6 +202,8 @@ Public Class VisCircle
 
         ' The spectrum is drawn only while the channel is playing.
         If Bass.BASS_ChannelIsActive(StreamID) <> Bass.BASS_ACTIVE.ACTIVE_PLAYING Then
+            WhitePen.Dispose()
+            PinkPen.Dispose()
             Exit Sub
         End If
 
@@ -230,9 +235,9 @@ Public Class VisCircle
     Private Sub RenderOutput()
         Try
             If VideoPreview IsNot Nothing Then
-                ' Both controls get the same bitmap object, which the next frame draws into again.
-                ' Errors are ignored so one failing control does not stop the other.
-                CType(VideoPreview, PictureBox).Image = bit
+                ' Each control gets its own copy of the bitmap, which the next frame draws into
+                ' again. Errors are ignored so one failing control does not stop the other.
+                ShowFrame(CType(VideoPreview, PictureBox))
             End If
         Catch ex As Exception
 
@@ -240,12 +245,27 @@ Public Class VisCircle
 
         Try
             If VideoOutput IsNot Nothing Then
-                CType(VideoOutput, PictureBox).Image = bit
+                ShowFrame(CType(VideoOutput, PictureBox))
             End If
         Catch ex As Exception
 
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Hands the control a copy of the frame on the control's own thread, so the next frame is drawn
+    ''' into bit while the control paints the copy. The copy it showed before is disposed.
+    ''' </summary>
+    Private Sub ShowFrame(ByVal pb As PictureBox)
+        Dim frame As Image = CType(bit.Clone(), Image)
+        frame.Tag = Me
+        Dim show As MethodInvoker = Sub()
+                                        Dim old As Image = pb.Image
+                                        pb.Image = frame
+                                        If old IsNot Nothing AndAlso old.Tag Is Me Then old.Dispose()
+                                    End Sub
+        If pb.InvokeRequired Then pb.BeginInvoke(show) Else show()
     End Sub
 
     Private Function Sqrt(ByVal num As Double) As Double
@@ -283,10 +303,10 @@ Public Class VisCircle
     Public Overrides Sub [Stop]()
 
         If _thSubThread Is Nothing Then Exit Sub
-        ' Waits while the thread still reports AbortRequested, then drops the reference so Start
-        ' can create a new thread.
+        ' Waits for the loop thread to end, then drops the reference so Start can create a new
+        ' thread.
         MyBase.Stop()
-        While _thSubThread.ThreadState = System.Threading.ThreadState.AbortRequested
+        While Not _thSubThread.Join(10)
             Debug.WriteLine("DetectCuePoints() Stop: " & Environment.TickCount)
         End While
         _thSubThread = Nothing

@@ -52,9 +52,10 @@ Public Class VisSpectCircle
         Dim curPeyb As Integer = GraphHeight - 20
         Dim curPexb As Integer = GraphWidth - 140
 
-        level = Bass.BASS_ChannelGetLevel(StreamID)
+        level = Math.Max(Bass.BASS_ChannelGetLevel(StreamID), 0)
         ' Low word is the left level and high word the right, each 0 to 32768. Dividing by 256
-        ' gives 0 to 128 pixels. Option Strict requires the CInt.
+        ' gives 0 to 128 pixels. Option Strict requires the CInt. A channel that is not playing
+        ' returns -1, taken as silence.
         Left = CInt(Bass.GetLoWord(level) / 256)
         Right = CInt(Bass.GetHiWord(level) / 256)
 
@@ -122,7 +123,8 @@ Public Class VisSpectCircle
         Dim R As New Random(System.DateTime.Now.Millisecond)
 
         ' Gives -1 to 255, used both as alpha and as diameter. Silence gives -1, hence the clamp.
-        level = CInt(Bass.GetLoWord(Bass.BASS_ChannelGetLevel(StreamID)) / 128) - 1
+        ' The -1 of a channel that is not playing is taken as silence.
+        level = CInt(Bass.GetLoWord(Math.Max(Bass.BASS_ChannelGetLevel(StreamID), 0)) / 128) - 1
 
         If level < 0 Then
             level = 0
@@ -153,9 +155,10 @@ Public Class VisSpectCircle
         Dim PinkPen As New Pen(Color.Pink, 2)
         Dim buffer() As Short = New Short(GraphWidth * 2) {}
         Dim WhiteSide As Boolean = False
+        ' ch is the byte count returned, ch / 2 samples.
         ch = Bass.BASS_ChannelGetData(StreamID, buffer(0), GraphWidth * 2)
 
-        For c = 0 To ch - 1
+        For c = 0 To ch \ 2 - 1
             ' Alternate samples feed the white and pink traces.
             WhiteSide = Not WhiteSide
             If WhiteSide = True Then
@@ -197,6 +200,8 @@ Public Class VisSpectCircle
 
         ' With no playing channel the frame keeps only the black background and the circle.
         If Bass.BASS_ChannelIsActive(StreamID) <> Bass.BASS_ACTIVE.ACTIVE_PLAYING Then
+            WhitePen.Dispose()
+            PinkPen.Dispose()
             Exit Sub
         End If
 
@@ -229,9 +234,9 @@ Public Class VisSpectCircle
     Private Sub RenderOutput()
         Try
             If VideoPreview IsNot Nothing Then
-                ' The same bitmap goes to both targets and is redrawn in place on the next frame.
-                ' Control errors are ignored.
-                CType(VideoPreview, PictureBox).Image = bit
+                ' Each target gets its own copy of the bitmap, which is redrawn in place on the
+                ' next frame. Control errors are ignored.
+                ShowFrame(CType(VideoPreview, PictureBox))
             End If
         Catch ex As Exception
 
@@ -239,12 +244,27 @@ Public Class VisSpectCircle
 
         Try
             If VideoOutput IsNot Nothing Then
-                CType(VideoOutput, PictureBox).Image = bit
+                ShowFrame(CType(VideoOutput, PictureBox))
             End If
         Catch ex As Exception
 
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Hands the control a copy of the frame on the control's own thread, so the next frame is drawn
+    ''' into bit while the control paints the copy. The copy it showed before is disposed.
+    ''' </summary>
+    Private Sub ShowFrame(ByVal pb As PictureBox)
+        Dim frame As Image = CType(bit.Clone(), Image)
+        frame.Tag = Me
+        Dim show As MethodInvoker = Sub()
+                                        Dim old As Image = pb.Image
+                                        pb.Image = frame
+                                        If old IsNot Nothing AndAlso old.Tag Is Me Then old.Dispose()
+                                    End Sub
+        If pb.InvokeRequired Then pb.BeginInvoke(show) Else show()
     End Sub
 
     Private Function Sqrt(ByVal num As Double) As Double
@@ -282,10 +302,10 @@ Public Class VisSpectCircle
     Public Overrides Sub [Stop]()
 
         If _thSubThread Is Nothing Then Exit Sub
-        ' After the base Stop, waits out any pending abort. Clearing the field then lets Start run
-        ' again.
+        ' After the base Stop, waits for the loop thread to end. Clearing the field then lets
+        ' Start run again.
         MyBase.Stop()
-        While _thSubThread.ThreadState = System.Threading.ThreadState.AbortRequested
+        While Not _thSubThread.Join(10)
             Debug.WriteLine("DetectCuePoints() Stop: " & Environment.TickCount)
         End While
         _thSubThread = Nothing

@@ -4,7 +4,7 @@ Imports System.Threading
 
 ''' <summary>
 ''' Draws a 1024-bin FFT bar graph with two stereo oscilloscope traces on one bitmap, redrawn on
-''' a background thread and pushed to the preview and output picture boxes.
+''' a background thread; copies of it are pushed to the preview and output picture boxes.
 ''' </summary>
 Public Class VisSpectScope
     Inherits VisualizationBase
@@ -68,6 +68,9 @@ Public Class VisSpectScope
                 z = Nothing
                 zb = Nothing
             End Try
+        Else
+            z.Dispose()
+            zb.Dispose()
         End If
     End Sub
 
@@ -88,10 +91,10 @@ Public Class VisSpectScope
         vBottom = GraphHeight - 20
         vRight = GraphWidth - 140
 
-        Level = Bass.BASS_ChannelGetLevel(StreamID)
+        Level = Math.Max(Bass.BASS_ChannelGetLevel(StreamID), 0)
         ' BASS_ChannelGetLevel packs the left level in the low word and the right in the high
         ' word, each 0..32768. Dividing by 256 maps that onto the 128 px gauge, so 16384
-        ' becomes 64 px.
+        ' becomes 64 px. A channel that is not playing returns -1, taken as silence.
         LeftLevel = Bass.GetLoWord(Level) / 256
         RightLevel = Bass.GetHiWord(Level) / 256
 
@@ -148,8 +151,9 @@ Public Class VisSpectScope
         Dim pRight As Integer = 0
         Dim Rnd As New Random(Now.Millisecond)
         ' Dividing 0..32768 by 128 and subtracting 1 gives 0..255, which fits the alpha
-        ' channel. The clamp covers silence, which would give -1.
-        pRight = CInt(Bass.GetLoWord(Bass.BASS_ChannelGetLevel(StreamID)) / 128) - 1
+        ' channel. The clamp covers silence, which would give -1. The -1 of a channel that is not
+        ' playing is taken as silence.
+        pRight = CInt(Bass.GetLoWord(Math.Max(Bass.BASS_ChannelGetLevel(StreamID), 0)) / 128) - 1
         If pRight < 0 Then pRight = 0
         z.Color = Color.FromArgb(pRight, Rnd.Next(50, 255), Rnd.Next(50, 255), Rnd.Next(50, 255))
         z.Width = CInt(pRight / 14)
@@ -172,15 +176,16 @@ Public Class VisSpectScope
         Dim FirstPace As Boolean = False
         Dim pRight As Integer = 0
         Dim Rnd As New Random(Now.Millisecond)
-        ' BASS returns -1 on error, and then the loop below does not run.
+        ' BASS returns -1 on error, and then the loop below does not run. Otherwise numRead is
+        ' the byte count, numRead / 2 samples.
         Dim numRead As Integer = Bass.BASS_ChannelGetData(StreamID, buffer(0), GraphWidth * 2)
 
-        For i As Integer = 0 To numRead - 1
+        For i As Integer = 0 To numRead \ 2 - 1
             ' Samples alternate. For a stereo stream the even ones go to the upper trace and
             ' the odd ones to the lower.
             FirstPace = Not FirstPace
 
-            pRight = CInt(Bass.GetLoWord(Bass.BASS_ChannelGetLevel(StreamID)) / 128) - 1
+            pRight = CInt(Bass.GetLoWord(Math.Max(Bass.BASS_ChannelGetLevel(StreamID), 0)) / 128) - 1
             If pRight < 0 Then pRight = 0
             z.Color = Color.FromArgb(pRight, Rnd.Next(50, 255), Rnd.Next(50, 255), Rnd.Next(50, 255))
             z.Width = CInt(pRight / 14)
@@ -212,25 +217,40 @@ Public Class VisSpectScope
     End Sub
 
     ''' <summary>
-    ''' Both boxes get the same bitmap. Each assignment has its own Try, so a failure on the
-    ''' preview still lets the output update.
+    ''' Each box gets its own copy of the bitmap. Each assignment has its own Try, so a failure on
+    ''' the preview still lets the output update.
     ''' </summary>
     Private Sub RenderOutput()
         Try
             If VideoPreview IsNot Nothing Then
-                CType(VideoPreview, PictureBox).Image = bit
+                ShowFrame(CType(VideoPreview, PictureBox))
             End If
         Catch ex As Exception
 
         End Try
         Try
             If VideoOutput IsNot Nothing Then
-                CType(VideoOutput, PictureBox).Image = bit
+                ShowFrame(CType(VideoOutput, PictureBox))
             End If
         Catch ex As Exception
 
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Hands the control a copy of the frame on the control's own thread, so the next frame is drawn
+    ''' into bit while the control paints the copy. The copy it showed before is disposed.
+    ''' </summary>
+    Private Sub ShowFrame(ByVal pb As PictureBox)
+        Dim frame As Image = CType(bit.Clone(), Image)
+        frame.Tag = Me
+        Dim show As MethodInvoker = Sub()
+                                        Dim old As Image = pb.Image
+                                        pb.Image = frame
+                                        If old IsNot Nothing AndAlso old.Tag Is Me Then old.Dispose()
+                                    End Sub
+        If pb.InvokeRequired Then pb.BeginInvoke(show) Else show()
     End Sub
 
     Private Function Sqrt(ByVal num As Double) As Double
@@ -263,10 +283,9 @@ Public Class VisSpectScope
 
     Public Overrides Sub [Stop]()
         If _thSubThread IsNot Nothing Then
-            ' Only sets the cancel flag. The loop may still be in its last sleep or frame when
-            ' this returns.
+            ' Sets the cancel flag, then waits for the loop to finish its last sleep or frame.
             MyBase.[Stop]()
-            While _thSubThread.ThreadState = System.Threading.ThreadState.AbortRequested
+            While Not _thSubThread.Join(10)
                 Debug.WriteLine("DetectCuePoints() Stop: " & Environment.TickCount.ToString)
             End While
             _thSubThread = Nothing

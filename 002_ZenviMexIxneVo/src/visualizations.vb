@@ -4,8 +4,8 @@ Imports System, System.Data
 Imports System.Drawing.Drawing2D
 
 ''' <summary>
-''' Draws visualizations of the BASS channel in StreamID into a single 350x270 bitmap, which Start
-''' hands to the preview and output controls each frame.
+''' Draws visualizations of the BASS channel in StreamID into a single 350x270 bitmap, a copy of
+''' which Start hands to the preview and output controls each frame.
 ''' </summary>
 Public Class Visualizations
     Dim _CancelFlag As Boolean = False
@@ -34,7 +34,7 @@ Public Class Visualizations
     Dim GraphWidth As Integer = 350
     Dim GraphHeight As Integer = 270
     ''' <summary>
-    ''' The same bitmap object is drawn on in place and assigned to both controls every frame.
+    ''' The same bitmap object is drawn on in place every frame; the controls get copies of it.
     ''' </summary>
     Dim bit As New Bitmap(GraphWidth, GraphHeight)
     Dim graph As Graphics = Graphics.FromImage(bit)
@@ -69,12 +69,11 @@ Public Class Visualizations
             Return _StreamID
         End Get
         Set(ByVal Value As Integer)
+            ' A new stream moves on to the next of the visualizations 0 to 2.
             If _StreamID <> Value Then
                 VisNumber += 1
-                If VisNumber = 4 Then VisNumber = 0
+                If VisNumber = 3 Then VisNumber = 0
             End If
-            ' After any assignment VisNumber ends at 3, whatever the steps above produced.
-            VisNumber = 3
             _StreamID = Value
         End Set
     End Property
@@ -106,7 +105,7 @@ Public Class Visualizations
         Dim fft(1023) As Single
         Dim b0 As Integer
 
-        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then Exit Sub
+        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then p.Dispose() : p2.Dispose() : Exit Sub
         Bass.BASS_ChannelGetData(_StreamID, fft(0), &H80000001)
         ' With GraphWidth 350 and step 4, x runs from 0 to 348, giving 88 bars. The highest index
         ' read is 349, inside the 1024-element buffer.
@@ -138,7 +137,7 @@ Public Class Visualizations
         Dim fft(1023) As Single
         Dim b0 As Integer
 
-        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then Exit Sub
+        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then p.Dispose() : p2.Dispose() : Exit Sub
         Bass.BASS_ChannelGetData(_StreamID, fft(0), &H80000001)
         ' Step 8 gives 44 wider bars, with x from 0 to 344.
         For x As Integer = 0 To GraphWidth Step sSize * 2
@@ -169,7 +168,7 @@ Public Class Visualizations
 
         Dim x As Integer = 0
         yy = 0
-        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then Exit Sub
+        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then p.Dispose() : Exit Sub
         Bass.BASS_ChannelGetData(_StreamID, fft(0), &H80000001)
         rnd = New Random(Now.Millisecond)
         For x = 0 To GraphWidth Step sSize
@@ -211,7 +210,7 @@ Public Class Visualizations
         Dim b0 As Integer
         Dim barHeight As Integer
 
-        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then Exit Sub
+        If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then p.Dispose() : p2.Dispose() : Exit Sub
         Bass.BASS_ChannelGetData(_StreamID, fft(0), &H80000001)
         For x As Integer = 0 To GraphWidth Step sSize
             barHeight = Sqrt(fft(x + 1)) * 3 * GraphHeight
@@ -240,9 +239,9 @@ Public Class Visualizations
 
         left = False
         ' The length is in bytes: 700 bytes of 16-bit interleaved stereo. l receives the byte
-        ' count actually returned.
+        ' count actually returned, which holds l / 2 samples.
         l = Bass.BASS_ChannelGetData(_StreamID, buffer(0), GraphWidth * 2)
-        For i = 0 To l - 1
+        For i = 0 To l \ 2 - 1
             ' Samples alternate left, right. Starting from False makes index 0 the left channel.
             left = Not left
             If left Then
@@ -289,7 +288,8 @@ Public Class Visualizations
         Dim p As New Pen(Color.Azure, 2)
         Dim p2 As New Pen(Color.BlueViolet, 2)
 
-        level = Bass.BASS_ChannelGetLevel(_StreamID)
+        ' A channel that is not playing returns -1, taken as silence.
+        level = Math.Max(Bass.BASS_ChannelGetLevel(_StreamID), 0)
         ' Level words range from 0 to 32768, so dividing by 256 gives 0 to 128, the inner width of
         ' each meter.
         Left = Bass.GetLoWord(level) / 256
@@ -339,7 +339,8 @@ Public Class Visualizations
         Dim l As Integer
 
         rnd = New Random(Now.Millisecond)
-        ' 1000 bytes fit in the 701-element Short buffer, which holds 1402 bytes.
+        ' 1000 bytes fit in the 701-element Short buffer, which holds 1402 bytes. l bytes are
+        ' l / 2 samples.
         l = 1000
         l = Bass.BASS_ChannelGetData(_StreamID, buffer(0), l)
         ' The left trace gets a random offset of 0 to 134. The right trace below gets 68 to 201.
@@ -347,7 +348,7 @@ Public Class Visualizations
         rnd = New Random(Now.Millisecond)
         p.Color = Color.FromArgb(rnd.Next(15, 255), rnd.Next(50, 255), rnd.Next(50, 255), rnd.Next(50, 255))
         p.Width = rnd.Next(1, 7)
-        For i = 0 To l - 1 Step 2
+        For i = 0 To l \ 2 - 1 Step 2
             y1 = CInt((buffer(i) + 32768) / 65535 * (GraphHeight / 2))
             x = CInt(GraphWidth * i * 2 / l)
             graph.DrawLine(p, x, Y + y1, x + 1, Y + y1 + 1)
@@ -356,7 +357,7 @@ Public Class Visualizations
         rnd = New Random(Now.Millisecond)
         p2.Color = Color.FromArgb(rnd.Next(15, 255), rnd.Next(50, 255), rnd.Next(50, 255), rnd.Next(50, 255))
         p2.Width = rnd.Next(1, 7)
-        For i = 1 To l - 1 Step 2
+        For i = 1 To l \ 2 - 1 Step 2
             y1 = CInt((buffer(i) + 32768) / 65535 * (GraphHeight / 2))
             x = CInt(GraphWidth * i / 500)
             graph.DrawLine(p2, x, Y + y1, x + 1, Y + y1 + 1)
@@ -383,8 +384,8 @@ Public Class Visualizations
         yy = 0
         rnd = New Random(Now.Millisecond)
         ' Scales the 0..32768 level to 0..255 so it can serve as alpha, which Color.FromArgb
-        ' requires to stay within 0 to 255.
-        yy = Bass.GetLoWord(Bass.BASS_ChannelGetLevel(_StreamID)) / 128 - 1
+        ' requires to stay within 0 to 255. The -1 of a channel that is not playing is silence.
+        yy = Bass.GetLoWord(Math.Max(Bass.BASS_ChannelGetLevel(_StreamID), 0)) / 128 - 1
         If yy < 0 Then yy = 0
         p.Color = Color.FromArgb(yy, rnd.Next(50, 255), rnd.Next(50, 255), rnd.Next(50, 255))
         ' Pen width grows to about 18 at full level, and the circle of diameter yy is centred on
@@ -400,6 +401,20 @@ Public Class Visualizations
         Finally
             p = Nothing
         End Try
+    End Sub
+    ''' <summary>
+    ''' Hands the control a copy of the frame on the control's own thread, so the next frame is drawn
+    ''' into bit while the control paints the copy. The copy it showed before is disposed.
+    ''' </summary>
+    Private Sub ShowFrame(ByVal pb As PictureBox)
+        Dim frame As Image = bit.Clone()
+        frame.Tag = Me
+        Dim show As MethodInvoker = Sub()
+                                        Dim old As Image = pb.Image
+                                        pb.Image = frame
+                                        If old IsNot Nothing AndAlso old.Tag Is Me Then old.Dispose()
+                                    End Sub
+        If pb.InvokeRequired Then pb.BeginInvoke(show) Else show()
     End Sub
     ''' <summary>
     ''' Blocks the calling thread in a loop until Stop sets the cancel flag.
@@ -458,12 +473,12 @@ Public Class Visualizations
                     Try
                         ' Only a PictureBox can show the frame. Other control types fail the cast
                         ' and are skipped.
-                        If _VideoPreview IsNot Nothing Then CType(_VideoPreview, PictureBox).Image = bit
+                        If _VideoPreview IsNot Nothing Then ShowFrame(CType(_VideoPreview, PictureBox))
                     Catch ex As Exception
 
                     End Try
                     Try
-                        If _VideoOutput IsNot Nothing Then CType(_VideoOutput, PictureBox).Image = bit
+                        If _VideoOutput IsNot Nothing Then ShowFrame(CType(_VideoOutput, PictureBox))
                     Catch ex As Exception
 
                     End Try
