@@ -237,7 +237,7 @@ Public Class VisCircle
             If VideoPreview IsNot Nothing Then
                 ' Each control gets its own copy of the bitmap, which the next frame draws into
                 ' again. Errors are ignored so one failing control does not stop the other.
-                ShowFrame(CType(VideoPreview, PictureBox))
+                ShowFrame(CType(VideoPreview, PictureBox), bit)
             End If
         Catch ex As Exception
 
@@ -245,27 +245,12 @@ Public Class VisCircle
 
         Try
             If VideoOutput IsNot Nothing Then
-                ShowFrame(CType(VideoOutput, PictureBox))
+                ShowFrame(CType(VideoOutput, PictureBox), bit)
             End If
         Catch ex As Exception
 
         End Try
 
-    End Sub
-
-    ''' <summary>
-    ''' Hands the control a copy of the frame on the control's own thread, so the next frame is drawn
-    ''' into bit while the control paints the copy. The copy it showed before is disposed.
-    ''' </summary>
-    Private Sub ShowFrame(ByVal pb As PictureBox)
-        Dim frame As Image = CType(bit.Clone(), Image)
-        frame.Tag = Me
-        Dim show As MethodInvoker = Sub()
-                                        Dim old As Image = pb.Image
-                                        pb.Image = frame
-                                        If old IsNot Nothing AndAlso old.Tag Is Me Then old.Dispose()
-                                    End Sub
-        If pb.InvokeRequired Then pb.BeginInvoke(show) Else show()
     End Sub
 
     Private Function Sqrt(ByVal num As Double) As Double

@@ -111,4 +111,19 @@ Partial Public Class VisualizationBase
         _CancelFlag = True
     End Sub
 
+    ''' <summary>
+    ''' Hands the control a copy of the frame on the control's own thread, so the next frame is drawn
+    ''' into bit while the control paints the copy. The copy it showed before is disposed.
+    ''' </summary>
+    Friend Shared Sub ShowFrame(ByVal pb As PictureBox, ByVal bit As Bitmap)
+        Dim frame As Image = CType(bit.Clone(), Image)
+        frame.Tag = bit
+        Dim show As MethodInvoker = Sub()
+                                        Dim old As Image = pb.Image
+                                        pb.Image = frame
+                                        If old IsNot Nothing AndAlso old.Tag Is bit Then old.Dispose()
+                                    End Sub
+        If pb.InvokeRequired Then pb.BeginInvoke(show) Else show()
+    End Sub
+
 End Class

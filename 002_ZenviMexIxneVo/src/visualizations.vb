@@ -403,20 +403,6 @@ Public Class Visualizations
         End Try
     End Sub
     ''' <summary>
-    ''' Hands the control a copy of the frame on the control's own thread, so the next frame is drawn
-    ''' into bit while the control paints the copy. The copy it showed before is disposed.
-    ''' </summary>
-    Private Sub ShowFrame(ByVal pb As PictureBox)
-        Dim frame As Image = bit.Clone()
-        frame.Tag = Me
-        Dim show As MethodInvoker = Sub()
-                                        Dim old As Image = pb.Image
-                                        pb.Image = frame
-                                        If old IsNot Nothing AndAlso old.Tag Is Me Then old.Dispose()
-                                    End Sub
-        If pb.InvokeRequired Then pb.BeginInvoke(show) Else show()
-    End Sub
-    ''' <summary>
     ''' Blocks the calling thread in a loop until Stop sets the cancel flag.
     ''' </summary>
     Public Overridable Sub Start()
@@ -473,12 +459,12 @@ Public Class Visualizations
                     Try
                         ' Only a PictureBox can show the frame. Other control types fail the cast
                         ' and are skipped.
-                        If _VideoPreview IsNot Nothing Then ShowFrame(CType(_VideoPreview, PictureBox))
+                        If _VideoPreview IsNot Nothing Then VisualizationBase.ShowFrame(CType(_VideoPreview, PictureBox), bit)
                     Catch ex As Exception
 
                     End Try
                     Try
-                        If _VideoOutput IsNot Nothing Then ShowFrame(CType(_VideoOutput, PictureBox))
+                        If _VideoOutput IsNot Nothing Then VisualizationBase.ShowFrame(CType(_VideoOutput, PictureBox), bit)
                     Catch ex As Exception
 
                     End Try
