@@ -16,7 +16,7 @@ Public Class Config
 	Public Shared Property Dsn() as string
 		get
 			SyncLock GetType(Config)
-				Return CType(System.Configuration.ConfigurationSettings.AppSettings("dsn"), String)
+				Return System.Configuration.ConfigurationSettings.AppSettings("dsn")
 			End SyncLock
 		End Get
 		set(ByVal Value As String)

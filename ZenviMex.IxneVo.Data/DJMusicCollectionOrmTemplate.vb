@@ -75,10 +75,10 @@ Public MustInherit Class DJMusicCollectionOrmTemplate
 		If sortDirection = sortDirection.Descend Then
 			InnerList.Reverse()
 		End If
-		' The cast goes through CObj so it compiles from the base type. At run time it only
+		' The cast compiles from the base type. At run time it only
 		' succeeds when this instance is a DJMusicCollection. Any other subclass gets an
 		' InvalidCastException after the list has already been reordered.
-		Return CType(CObj(Me), DJMusicCollection)
+		Return CType(Me, DJMusicCollection)
 	End Function
 
 	''' <summary>
