@@ -31,14 +31,14 @@ Imports OrmLib
     ''' </summary>
     Public Function FilterBy(ByVal propertyName As String, ByVal searchValue As Object, ByVal comparer As CompareType) As AudioPlayCollection
         Dim currentAudioPlay As AudioPlay
-        Dim results As Object = New AudioPlayCollection
+        Dim results As New AudioPlayCollection
 
         For Each currentAudioPlay In Me.List
             If Match(comparer, currentAudioPlay(propertyName), searchValue) Then
                 results.Add(currentAudioPlay)
             End If
         Next
-        Return CType(results, AudioPlayCollection)
+        Return results
     End Function
 
     Public Function SortBy(ByVal propertyName As String) As AudioPlayCollection
@@ -144,7 +144,7 @@ Imports OrmLib
 
     Public Function FilterByAudioID(ByVal searchValue As Int32, ByVal comparer As CompareType) As AudioPlayCollection
         Dim currentAudioPlay As AudioPlay
-        Dim results As Object = New AudioPlayCollection
+        Dim results As New AudioPlayCollection
 
         For Each currentAudioPlay In Me.List
             If Match(comparer, currentAudioPlay.AudioID, searchValue) Then
@@ -153,7 +153,7 @@ Imports OrmLib
         Next
         ' The filtered result takes this collection's Parent.
         results.Parent = Me.Parent
-        Return CType(results, AudioPlayCollection)
+        Return results
     End Function
 
     Public Function FilterByAudioID(ByVal searchValue As String) As AudioPlayCollection
@@ -170,7 +170,7 @@ Imports OrmLib
 
     Public Function FilterByPlayDate(ByVal searchValue As DateTime, ByVal comparer As CompareType) As AudioPlayCollection
         Dim currentAudioPlay As AudioPlay
-        Dim results As Object = New AudioPlayCollection
+        Dim results As New AudioPlayCollection
 
         For Each currentAudioPlay In Me.List
             If Match(comparer, currentAudioPlay.PlayDate, searchValue) Then
@@ -178,7 +178,7 @@ Imports OrmLib
             End If
         Next
         results.Parent = Me.Parent
-        Return CType(results, AudioPlayCollection)
+        Return results
     End Function
 
     Public Function FilterByPlayDate(ByVal searchValue As String) As AudioPlayCollection

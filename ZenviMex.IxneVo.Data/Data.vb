@@ -259,15 +259,13 @@ Public Class FetchPath
  Public Shared ReadOnly Property AudioPlay() As o.AudioPlayRelation
    Get
      ' A new list is made on each read, so two fetch paths never share relations.
-     Dim relationList As New ArrayList
-     Return New o.AudioPlayRelation(relationList, "AudioPlay")
+     Return New o.AudioPlayRelation(New ArrayList, "AudioPlay")
    End Get
  End Property
 
  Public Shared ReadOnly Property DJMusic() As o.DJMusicRelation
    Get
-     Dim relationList As New ArrayList
-     Return New o.DJMusicRelation(relationList, "DJMusic")
+     Return New o.DJMusicRelation(New ArrayList, "DJMusic")
    End Get
  End Property
 
