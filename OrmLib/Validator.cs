@@ -13,7 +13,7 @@ namespace OrmLib
         /// <summary>
         /// The whole stripped input must be 13 to 16 digits.
         /// </summary>
-        private static Regex r = new Regex(@"^\d{13,16}$");
+        private static Regex regexCreditCard = new Regex(@"^\d{13,16}$");
         /// <summary>
         /// Allowed characters are '*', '-', '_', '!' and word characters, 6 to 30 of them.
         /// </summary>
@@ -35,7 +35,7 @@ namespace OrmLib
 
 			cardNumber = cardNumber.Replace("-",""); //strip out all dashes
 
-			if (r.Match(cardNumber).Length>0)
+			if (regexCreditCard.Match(cardNumber).Length>0)
 			{
 				return true;
 			}
