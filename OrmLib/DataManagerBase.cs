@@ -157,7 +157,7 @@ namespace OrmLib
 					{
 						string tableMap = "Table";
 						if (i != 0) tableMap += i.ToString();
-						da.TableMappings.Add(tableMap, splitTables[i].ToString());
+						da.TableMappings.Add(tableMap, splitTables[i]);
 					}
 				}
 
@@ -274,11 +274,11 @@ namespace OrmLib
 			else
 				_lastQueryText += this.CreateSqlForRoot(table);
 
-			Hashtable h1 = new Hashtable();
+			Hashtable relationsRetrieved = new Hashtable();
 			ValidateFetchPathRelations(table, relations);
 			foreach(FetchPathRelation fpr in relations)
 			{
-				_lastQueryText += this.CreateSQLForRelatives(table, h1, fpr);
+				_lastQueryText += this.CreateSQLForRelatives(table, relationsRetrieved, fpr);
 			}
 			_lastQueryText += CreateSQLForSelectAndCleanup();
 			return _lastQueryText;
@@ -1836,7 +1836,7 @@ namespace OrmLib
 				{
 					if (o is Criteria)
 					{
-						tempList.Add((Criteria)o);
+						tempList.Add(o);
 					}
 					if (o is CriteriaGroup)
 					{
@@ -1847,7 +1847,7 @@ namespace OrmLib
 				{
 					if (o is Criteria)
 					{
-						tempList.Add((Criteria)o);
+						tempList.Add(o);
 					}
 					if (o is CriteriaGroup)
 					{
