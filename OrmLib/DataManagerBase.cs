@@ -459,14 +459,14 @@ namespace OrmLib
 			OrderedTables.Clear();
 			OrderedTables.Add(ParentTable);
 
-			string declarVar1 = "\nDECLARE @temp{0} TABLE ([{1}] {2}, orm_InsertOrder int identity(1,1))\n";
+			string declareTempVar = "\nDECLARE @temp{0} TABLE ([{1}] {2}, orm_InsertOrder int identity(1,1))\n";
 			string insertTempVar = "\n\tINSERT\t@temp{0}\n\tSELECT\tDISTINCT\n\t\t[{2}].[{1}]\n";
 
 			string declarSelect = "\tFROM\t{0}\n";
 			string whereClause = "\tWHERE\t{0}\n";
 
 			DataColumn dc = _dataSet.Tables[ParentTable].PrimaryKey[0];
-			string declarStmt = string.Format(declarVar1, this.GetValidTableName(ParentTable), dc.ColumnName, TypeHelper.GetSqlTypeString(dc.DataType));
+			string declarStmt = string.Format(declareTempVar, this.GetValidTableName(ParentTable), dc.ColumnName, TypeHelper.GetSqlTypeString(dc.DataType));
 			string MainStatement = string.Format(insertTempVar, this.GetValidTableName(ParentTable), dc.ColumnName, ParentTable);	
 			string FromClause = "";
 			string WhereClause = "";
@@ -661,11 +661,11 @@ namespace OrmLib
 			string childVariableTableName = "@temp" + GetValidTableName(aParentTable);
 			
 
-			string insertTempVarString2 = "";
+			string declareTempVarString = "";
 			if (!OrderedTables.Contains(aParentTable))
 			{
 				//we only need this if the relation is not already in the output list.
-				insertTempVarString2 = string.Format("\nDECLARE {0} TABLE ([{1}] {2}, orm_InsertOrder int identity(1,1))\n", 
+				declareTempVarString = string.Format("\nDECLARE {0} TABLE ([{1}] {2}, orm_InsertOrder int identity(1,1))\n", 
 					childVariableTableName,
 					this._dataSet.Tables[aParentTable].PrimaryKey[0].ColumnName,
 					TypeHelper.GetSqlTypeString(this._dataSet.Tables[aParentTable].PrimaryKey[0].DataType));
@@ -676,7 +676,7 @@ namespace OrmLib
 				OrderedTables.Add(aChildTable);
 			}
 
-			string insertTempVarString3 = 
+			string insertTempVarString = 
 				"\n\tINSERT\t{0}([{1}]) ";
 
 			string selectString = 
@@ -692,8 +692,8 @@ namespace OrmLib
 				"\tAND\ttmp.[{4}] = [{5}].[{4}]\n";
 
 			//build the main sql string
-			sql += insertTempVarString2;
-			sql += string.Format(insertTempVarString3, 
+			sql += declareTempVarString;
+			sql += string.Format(insertTempVarString, 
 				childVariableTableName, 
 				this._dataSet.Tables[aParentTable].PrimaryKey[0].ColumnName);
 			sql += string.Format(selectString, 
