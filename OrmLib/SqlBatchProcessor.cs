@@ -83,9 +83,9 @@ namespace OrmLib
 					bProcessLockAcquired = true;
 
 					FileStream f = BatchUpdate.OpenRead();
-					StreamReader sw = new StreamReader(f);
-					string sql = sw.ReadToEnd();
-					sw.Close();
+					StreamReader sr = new StreamReader(f);
+					string sql = sr.ReadToEnd();
+					sr.Close();
 					f.Close();
 
 					ExecuteSql(sql);
