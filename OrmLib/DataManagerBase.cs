@@ -1606,14 +1606,14 @@ namespace OrmLib
 				string selectMatch = " AND [{0}].[{1}] = [{2}].[{3}] ";
 				string outWhere = "";
 				string joinsString = "";
-				Relation[] r = (Relation[])JoinPath.RelationList.ToArray(typeof(Relation));
-				foreach(Relation r2 in r)
+				Relation[] relations = (Relation[])JoinPath.RelationList.ToArray(typeof(Relation));
+				foreach(Relation relation in relations)
 				{
-					if (r2.ChildTable.Length == 0 && r2.ChildColumn.Length == 0)
+					if (relation.ChildTable.Length == 0 && relation.ChildColumn.Length == 0)
 					{
 						string outTableName, outColumnName;
-						outTableName = r2.ParentAlias;
-						outColumnName = r2.ParentColumn;
+						outTableName = relation.ParentAlias;
+						outColumnName = relation.ParentColumn;
 						if (data != null && matchType != MatchType.IsNull && matchType != MatchType.IsNotNull)
 						{
 							if((matchType == MatchType.In) || (matchType == MatchType.NotIn))
@@ -1634,13 +1634,13 @@ namespace OrmLib
 					else 
 					{
 						string j;
-						if (!r2.ChildIsParent)
+						if (!relation.ChildIsParent)
 						{
-							j = string.Format(selectMatch, r2.ChildAlias, r2.ChildColumn, r2.ParentAlias, r2.ParentColumn);
+							j = string.Format(selectMatch, relation.ChildAlias, relation.ChildColumn, relation.ParentAlias, relation.ParentColumn);
 						}
 						else
 						{
-							j = string.Format(selectMatch, r2.ParentAlias, r2.ChildColumn, r2.ChildAlias, r2.ParentColumn);
+							j = string.Format(selectMatch, relation.ParentAlias, relation.ChildColumn, relation.ChildAlias, relation.ParentColumn);
 						}
 						if(!joins.Contains(j))
 						{
