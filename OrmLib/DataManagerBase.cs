@@ -157,7 +157,7 @@ namespace OrmLib
 					{
 						string tableMap = "Table";
 						if (i != 0) tableMap += i.ToString();
-						da.TableMappings.Add(tableMap, splitTables[i].ToString());
+						da.TableMappings.Add(tableMap, splitTables[i]);
 					}
 				}
 
@@ -274,11 +274,11 @@ namespace OrmLib
 			else
 				_lastQueryText += this.CreateSqlForRoot(table);
 
-			Hashtable h1 = new Hashtable();
+			Hashtable relationsRetrieved = new Hashtable();
 			ValidateFetchPathRelations(table, relations);
 			foreach(FetchPathRelation fpr in relations)
 			{
-				_lastQueryText += this.CreateSQLForRelatives(table, h1, fpr);
+				_lastQueryText += this.CreateSQLForRelatives(table, relationsRetrieved, fpr);
 			}
 			_lastQueryText += CreateSQLForSelectAndCleanup();
 			return _lastQueryText;
@@ -459,14 +459,14 @@ namespace OrmLib
 			OrderedTables.Clear();
 			OrderedTables.Add(ParentTable);
 
-			string declarVar1 = "\nDECLARE @temp{0} TABLE ([{1}] {2}, orm_InsertOrder int identity(1,1))\n";
+			string declareTempVar = "\nDECLARE @temp{0} TABLE ([{1}] {2}, orm_InsertOrder int identity(1,1))\n";
 			string insertTempVar = "\n\tINSERT\t@temp{0}\n\tSELECT\tDISTINCT\n\t\t[{2}].[{1}]\n";
 
 			string declarSelect = "\tFROM\t{0}\n";
 			string whereClause = "\tWHERE\t{0}\n";
 
 			DataColumn dc = _dataSet.Tables[ParentTable].PrimaryKey[0];
-			string declarStmt = string.Format(declarVar1, this.GetValidTableName(ParentTable), dc.ColumnName, TypeHelper.GetSqlTypeString(dc.DataType));
+			string declarStmt = string.Format(declareTempVar, this.GetValidTableName(ParentTable), dc.ColumnName, TypeHelper.GetSqlTypeString(dc.DataType));
 			string MainStatement = string.Format(insertTempVar, this.GetValidTableName(ParentTable), dc.ColumnName, ParentTable);	
 			string FromClause = "";
 			string WhereClause = "";
@@ -661,11 +661,11 @@ namespace OrmLib
 			string childVariableTableName = "@temp" + GetValidTableName(aParentTable);
 			
 
-			string insertTempVarString2 = "";
+			string declareTempVarString = "";
 			if (!OrderedTables.Contains(aParentTable))
 			{
 				//we only need this if the relation is not already in the output list.
-				insertTempVarString2 = string.Format("\nDECLARE {0} TABLE ([{1}] {2}, orm_InsertOrder int identity(1,1))\n", 
+				declareTempVarString = string.Format("\nDECLARE {0} TABLE ([{1}] {2}, orm_InsertOrder int identity(1,1))\n", 
 					childVariableTableName,
 					this._dataSet.Tables[aParentTable].PrimaryKey[0].ColumnName,
 					TypeHelper.GetSqlTypeString(this._dataSet.Tables[aParentTable].PrimaryKey[0].DataType));
@@ -676,7 +676,7 @@ namespace OrmLib
 				OrderedTables.Add(aChildTable);
 			}
 
-			string insertTempVarString3 = 
+			string insertTempVarString = 
 				"\n\tINSERT\t{0}([{1}]) ";
 
 			string selectString = 
@@ -692,8 +692,8 @@ namespace OrmLib
 				"\tAND\ttmp.[{4}] = [{5}].[{4}]\n";
 
 			//build the main sql string
-			sql += insertTempVarString2;
-			sql += string.Format(insertTempVarString3, 
+			sql += declareTempVarString;
+			sql += string.Format(insertTempVarString, 
 				childVariableTableName, 
 				this._dataSet.Tables[aParentTable].PrimaryKey[0].ColumnName);
 			sql += string.Format(selectString, 
@@ -1606,14 +1606,14 @@ namespace OrmLib
 				string selectMatch = " AND [{0}].[{1}] = [{2}].[{3}] ";
 				string outWhere = "";
 				string joinsString = "";
-				Relation[] r = (Relation[])JoinPath.RelationList.ToArray(typeof(Relation));
-				foreach(Relation r2 in r)
+				Relation[] relations = (Relation[])JoinPath.RelationList.ToArray(typeof(Relation));
+				foreach(Relation relation in relations)
 				{
-					if (r2.ChildTable.Length == 0 && r2.ChildColumn.Length == 0)
+					if (relation.ChildTable.Length == 0 && relation.ChildColumn.Length == 0)
 					{
 						string outTableName, outColumnName;
-						outTableName = r2.ParentAlias;
-						outColumnName = r2.ParentColumn;
+						outTableName = relation.ParentAlias;
+						outColumnName = relation.ParentColumn;
 						if (data != null && matchType != MatchType.IsNull && matchType != MatchType.IsNotNull)
 						{
 							if((matchType == MatchType.In) || (matchType == MatchType.NotIn))
@@ -1634,13 +1634,13 @@ namespace OrmLib
 					else 
 					{
 						string j;
-						if (!r2.ChildIsParent)
+						if (!relation.ChildIsParent)
 						{
-							j = string.Format(selectMatch, r2.ChildAlias, r2.ChildColumn, r2.ParentAlias, r2.ParentColumn);
+							j = string.Format(selectMatch, relation.ChildAlias, relation.ChildColumn, relation.ParentAlias, relation.ParentColumn);
 						}
 						else
 						{
-							j = string.Format(selectMatch, r2.ParentAlias, r2.ChildColumn, r2.ChildAlias, r2.ParentColumn);
+							j = string.Format(selectMatch, relation.ParentAlias, relation.ChildColumn, relation.ChildAlias, relation.ParentColumn);
 						}
 						if(!joins.Contains(j))
 						{
@@ -1836,7 +1836,7 @@ namespace OrmLib
 				{
 					if (o is Criteria)
 					{
-						tempList.Add((Criteria)o);
+						tempList.Add(o);
 					}
 					if (o is CriteriaGroup)
 					{
@@ -1847,7 +1847,7 @@ namespace OrmLib
 				{
 					if (o is Criteria)
 					{
-						tempList.Add((Criteria)o);
+						tempList.Add(o);
 					}
 					if (o is CriteriaGroup)
 					{
