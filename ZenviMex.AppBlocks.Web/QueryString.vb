@@ -44,12 +44,12 @@ Public Class QueryString
         Dim strPair As Integer
         Dim strQueryItem As String
         Dim strQueryText As String
-        Dim objects As HttpServerUtility = HttpContext.Current.Server
+        Dim objServer As HttpServerUtility = HttpContext.Current.Server
         Dim strSql As String = "EXEC " & tableName & " "
 
         For strPair = 0 To queryCol.Count - 1
             strQueryItem = queryCol.GetKey(strPair)
-            strQueryText = objects.UrlDecode(queryCol.Get(queryCol.GetKey(strPair)))
+            strQueryText = objServer.UrlDecode(queryCol.Get(queryCol.GetKey(strPair)))
             Select Case Mid(strQueryItem, 1, 2).ToUpper(CultureInfo.CurrentCulture)
                 Case "C_"
                     strSql = strSql & "@" & Regex.Replace(Mid(strQueryItem, 3), "[^\w]", "") & " = '" & Replace(strQueryText, "'", "''") & "', "
@@ -71,7 +71,7 @@ Public Class QueryString
 
         m_Sql = strSql.Trim
 
-        objects = Nothing
+        objServer = Nothing
 
         Return m_Sql
     End Function
@@ -79,26 +79,26 @@ Public Class QueryString
         Dim strPair As Integer
         Dim strQueryItem As String
         Dim strQueryText As String
-        Dim objects As HttpServerUtility = HttpContext.Current.Server
+        Dim objServer As HttpServerUtility = HttpContext.Current.Server
         Dim strSql As String = ""
         For strPair = 0 To queryCol.Count - 1
             strQueryItem = queryCol.GetKey(strPair)
-            strQueryText = objects.UrlDecode(queryCol.Get(queryCol.GetKey(strPair)))
+            strQueryText = objServer.UrlDecode(queryCol.Get(queryCol.GetKey(strPair)))
             Select Case Mid(strQueryItem, 1, 2).ToUpper(CultureInfo.CurrentCulture)
                 Case "C_"
-                    strSql = strSql & "&" & strQueryItem & "=" & objects.UrlEncode(strQueryText)
+                    strSql = strSql & "&" & strQueryItem & "=" & objServer.UrlEncode(strQueryText)
                 Case "L_"
-                    strSql = strSql & "&" & strQueryItem & "=" & objects.UrlEncode(strQueryText)
+                    strSql = strSql & "&" & strQueryItem & "=" & objServer.UrlEncode(strQueryText)
                 Case "N_"
-                    strSql = strSql & "&" & strQueryItem & "=" & objects.UrlEncode(strQueryText)
+                    strSql = strSql & "&" & strQueryItem & "=" & objServer.UrlEncode(strQueryText)
                 Case "S_"
-                    strSql = strSql & "&" & strQueryItem & "=" & objects.UrlEncode(strQueryText)
+                    strSql = strSql & "&" & strQueryItem & "=" & objServer.UrlEncode(strQueryText)
             End Select
         Next
 
         m_Sql = Mid(strSql.Trim, 2)
 
-        objects = Nothing
+        objServer = Nothing
 
         Return m_Sql
     End Function
@@ -106,12 +106,12 @@ Public Class QueryString
         Dim strPair As Integer
         Dim strQueryItem As String
         Dim strQueryText As String
-        Dim objects As HttpServerUtility = HttpContext.Current.Server
+        Dim objServer As HttpServerUtility = HttpContext.Current.Server
         Dim strSql As String = "SELECT * FROM " & tableName & " WHERE ("
 
         For strPair = 0 To queryCol.Count - 1
             strQueryItem = queryCol.GetKey(strPair)
-            strQueryText = objects.UrlDecode(queryCol.Get(queryCol.GetKey(strPair)))
+            strQueryText = objServer.UrlDecode(queryCol.Get(queryCol.GetKey(strPair)))
             Select Case Mid(strQueryItem, 1, 2).ToUpper(CultureInfo.CurrentCulture)
                 Case "C_"
                     strSql = strSql & "[" & Mid(strQueryItem, 3).Replace("]", "]]") & "] = '" & strQueryText.Replace("'", "''") & "' AND "
@@ -144,16 +144,16 @@ Public Class QueryString
     End Function
 
     Public Sub ComboOptions(ByVal sql As String, ByVal field01 As String, ByVal field02 As String, ByVal combo01 As Object, ByVal defaultValue As String)
-        Dim item As SqlClient.SqlCommand
+        Dim objCmd As SqlClient.SqlCommand
         Dim record As SqlClient.SqlDataReader
         Dim cnx As New SqlConnection(System.Configuration.ConfigurationSettings.AppSettings("ConnStr"))
         Dim objCbo As System.Web.UI.WebControls.ListItem
 
-        item = New SqlClient.SqlCommand(sql, cnx)
-        item.CommandType = CommandType.Text
-        item.CommandText = sql
+        objCmd = New SqlClient.SqlCommand(sql, cnx)
+        objCmd.CommandType = CommandType.Text
+        objCmd.CommandText = sql
         cnx.Open()
-        record = item.ExecuteReader(CommandBehavior.CloseConnection)
+        record = objCmd.ExecuteReader(CommandBehavior.CloseConnection)
         Dim MoreData As Boolean = True
         Dim iCounter As Long
 
