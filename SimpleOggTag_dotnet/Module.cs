@@ -232,7 +232,7 @@ internal partial class Module {
     /// releases with free. Returns null when allocation fails. Each 16-bit unit is encoded on its
     /// own: below 0x80 as one byte, below 0x800 as two, otherwise as three.
     /// </summary>
-    public static unsafe byte* ca(ushort* s) {
+    public static unsafe byte* make_utf8_string(ushort* s) {
         int i = 0;
 
         {
@@ -329,7 +329,7 @@ internal partial class Module {
     /// Appends the given number of raw bytes to the pack buffer in order, with one 8-bit write
     /// each. A count of zero writes nothing.
     /// </summary>
-    public static unsafe void cd(oggpack_buffer* s, sbyte* p, int bytes) {
+    public static unsafe void _v_writestring(oggpack_buffer* s, sbyte* p, int bytes) {
         {
             for (uint c = (uint)bytes; c > 0; c--) {
                 // A byte above 0x7F widens with its sign bits set, but only the low 8 bits are
@@ -345,19 +345,19 @@ internal partial class Module {
     /// previous and current blocksizes. For example, a previous blocksize of 256 and a current one
     /// of 2048 give (256+2048)/4 = 576.
     /// </summary>
-    public static unsafe int cf(vcedit_state* s, ogg_packet* p) {
+    public static unsafe int _blocksize(vcedit_state* s, ogg_packet* p) {
         // The vorbis_info pointer is read from byte offset 12 of the state.
-        int modebits = Module.vorbis_packet_blocksize(*((vorbis_info**)((byte*)s + 12)), p);
+        int blocksize = Module.vorbis_packet_blocksize(*((vorbis_info**)((byte*)s + 12)), p);
         // Offset 56 holds the previous packet's blocksize, and zero there means no packet has been
         // seen yet.
-        int multiplier = *((int*)((byte*)s + 56));
-        int r = (multiplier + modebits) / 4;
+        int prevBlocksize = *((int*)((byte*)s + 56));
+        int r = (prevBlocksize + blocksize) / 4;
         // The first packet adds no samples and only stores its blocksize.
-        if (multiplier == 0) {
-            *((int*)((byte*)s + 56)) = modebits;
+        if (prevBlocksize == 0) {
+            *((int*)((byte*)s + 56)) = blocksize;
             return 0;
         }
-        *((int*)((byte*)s + 56)) = modebits;
+        *((int*)((byte*)s + 56)) = blocksize;
         return r;
     }
 }
