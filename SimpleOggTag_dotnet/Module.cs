@@ -240,7 +240,7 @@ internal partial class Module {
             // same thresholds, or its writes run past the allocation.
             i = 0;
             if (*(s) != (UInt16)0) {
-                ushort* p = (ushort*)(s + 1);
+                ushort* p = s + 1;
                 // p stays one unit ahead, so the loop encodes the unit at p-1 and stops after the
                 // last unit before the terminator. An empty string skips the loop and leaves a
                 // count of zero.
@@ -268,7 +268,7 @@ internal partial class Module {
             i = 0;
             byte* pointer = p2;
             if (*(s) != (UInt16)0) {
-                ushort* p = (ushort*)(s + 1);
+                ushort* p = s + 1;
                 do {
                     int ch = (int)(*(p - 1));
                     if ((uint)ch < (uint)128) {
@@ -295,7 +295,7 @@ internal partial class Module {
                 } while (*p++ != (UInt16)0);
             }
         }
-        *((byte*)(p2 + i)) = 0;
+        *(p2 + i) = 0;
         return p2;
     }
 
