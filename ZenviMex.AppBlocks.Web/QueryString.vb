@@ -41,15 +41,15 @@ Public Class QueryString
         Return txtSql
     End Function
     Public Function ReturnParameterStatement(ByVal queryCol As System.Collections.Specialized.NameValueCollection, ByVal tableName As String) As String
-        Dim strPair As Integer
+        Dim intPair As Integer
         Dim strQueryItem As String
         Dim strQueryText As String
         Dim objServer As HttpServerUtility = HttpContext.Current.Server
         Dim strSql As String = "EXEC " & tableName & " "
 
-        For strPair = 0 To queryCol.Count - 1
-            strQueryItem = queryCol.GetKey(strPair)
-            strQueryText = objServer.UrlDecode(queryCol.Get(queryCol.GetKey(strPair)))
+        For intPair = 0 To queryCol.Count - 1
+            strQueryItem = queryCol.GetKey(intPair)
+            strQueryText = objServer.UrlDecode(queryCol.Get(queryCol.GetKey(intPair)))
             Select Case Mid(strQueryItem, 1, 2).ToUpper(CultureInfo.CurrentCulture)
                 Case "C_"
                     strSql = strSql & "@" & Regex.Replace(Mid(strQueryItem, 3), "[^\w]", "") & " = '" & Replace(strQueryText, "'", "''") & "', "
@@ -76,14 +76,14 @@ Public Class QueryString
         Return m_Sql
     End Function
     Public Function ReturnQueryString(ByVal queryCol As System.Collections.Specialized.NameValueCollection) As String
-        Dim strPair As Integer
+        Dim intPair As Integer
         Dim strQueryItem As String
         Dim strQueryText As String
         Dim objServer As HttpServerUtility = HttpContext.Current.Server
         Dim strSql As String = ""
-        For strPair = 0 To queryCol.Count - 1
-            strQueryItem = queryCol.GetKey(strPair)
-            strQueryText = objServer.UrlDecode(queryCol.Get(queryCol.GetKey(strPair)))
+        For intPair = 0 To queryCol.Count - 1
+            strQueryItem = queryCol.GetKey(intPair)
+            strQueryText = objServer.UrlDecode(queryCol.Get(queryCol.GetKey(intPair)))
             Select Case Mid(strQueryItem, 1, 2).ToUpper(CultureInfo.CurrentCulture)
                 Case "C_"
                     strSql = strSql & "&" & strQueryItem & "=" & objServer.UrlEncode(strQueryText)
@@ -103,15 +103,15 @@ Public Class QueryString
         Return m_Sql
     End Function
     Public Function ReturnWhereStatement(ByVal queryCol As System.Collections.Specialized.NameValueCollection, ByVal tableName As String) As String
-        Dim strPair As Integer
+        Dim intPair As Integer
         Dim strQueryItem As String
         Dim strQueryText As String
         Dim objServer As HttpServerUtility = HttpContext.Current.Server
         Dim strSql As String = "SELECT * FROM " & tableName & " WHERE ("
 
-        For strPair = 0 To queryCol.Count - 1
-            strQueryItem = queryCol.GetKey(strPair)
-            strQueryText = objServer.UrlDecode(queryCol.Get(queryCol.GetKey(strPair)))
+        For intPair = 0 To queryCol.Count - 1
+            strQueryItem = queryCol.GetKey(intPair)
+            strQueryText = objServer.UrlDecode(queryCol.Get(queryCol.GetKey(intPair)))
             Select Case Mid(strQueryItem, 1, 2).ToUpper(CultureInfo.CurrentCulture)
                 Case "C_"
                     strSql = strSql & "[" & Mid(strQueryItem, 3).Replace("]", "]]") & "] = '" & strQueryText.Replace("'", "''") & "' AND "
