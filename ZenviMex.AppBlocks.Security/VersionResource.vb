@@ -68,7 +68,7 @@ Public Class VersionResource
             Exit Sub
         End If
 
-        Dim strFileData As FileVersionInfo
+        Dim objFileData As FileVersionInfo
         Dim objAssembly As [Assembly]
         Dim objAttrAsmComp As AssemblyCompanyAttribute
         Dim objAttrAsmCopyr As AssemblyCopyrightAttribute
@@ -77,10 +77,10 @@ Public Class VersionResource
         Dim objAttrAsmTitle As AssemblyTitleAttribute
         Dim objAttrAsmTrademark As AssemblyTrademarkAttribute
 
-        strFileData = FileVersionInfo.GetVersionInfo(_name)
+        objFileData = FileVersionInfo.GetVersionInfo(_name)
         ' The version comes from the file's version resource, so it is set even when the file is
         ' not a .NET assembly and the steps below fail.
-        _version = strFileData.FileVersion.ToString
+        _version = objFileData.FileVersion.ToString
 
         Try
             ' On failure objAssembly stays Nothing. Each attribute lookup below then throws and is
