@@ -17,9 +17,9 @@ Module mInternetConnection
     ''' looked at here.
     ''' </summary>
     Public Function IsOnline() As Boolean
-        Dim strReserved As Integer
+        Dim flags As Integer
         IsOnline = False
-        If InternetGetConnectedState(strReserved, 0) Then
+        If InternetGetConnectedState(flags, 0) Then
             IsOnline = True
         End If
     End Function
@@ -30,27 +30,27 @@ Module mInternetConnection
     ''' off in this file.
     ''' </summary>
     Public Function ViaLAN() As Boolean
-        Dim strReserved As Integer
+        Dim flags As Integer
         ViaLAN = False
-        InternetGetConnectedState(strReserved, 0)
+        InternetGetConnectedState(flags, 0)
         ' retrieve connection speed.
-        If (strReserved And INTERNET_CONNECTION_LAN) Then
+        If (flags And INTERNET_CONNECTION_LAN) Then
             ViaLAN = True
         End If
     End Function
     Public Function ViaProxy() As Boolean
-        Dim strReserved As Integer
+        Dim flags As Integer
         ViaProxy = False
-        InternetGetConnectedState(strReserved, 0)
-        If (strReserved And INTERNET_CONNECTION_PROXY) Then
+        InternetGetConnectedState(flags, 0)
+        If (flags And INTERNET_CONNECTION_PROXY) Then
             ViaProxy = True
         End If
     End Function
     Public Function ViaModem() As Boolean
-        Dim strReserved As Integer
+        Dim flags As Integer
         ViaModem = False
-        InternetGetConnectedState(strReserved, 0)
-        If (strReserved And INTERNET_CONNECTION_MODEM) Then
+        InternetGetConnectedState(flags, 0)
+        If (flags And INTERNET_CONNECTION_MODEM) Then
             ViaModem = True
         End If
     End Function
