@@ -244,7 +244,7 @@ Public Class Options
 		Dim mResult As Un4seen.BassLib21.Bass.BassBool
 		Dim sDriveLetter As String
 		Dim sDriveName As String
-		Dim BASS_CD_INFO_0 As Un4seen.BassLib21.BassCD.BASS_CD_INFO
+		Dim cdInfo As Un4seen.BassLib21.BassCD.BASS_CD_INFO
 		Dim strReadCDG As String = ""
 		Dim strReadInterlace As String = ""
 		Dim sDescription As IntPtr
@@ -276,17 +276,17 @@ Public Class Options
 			sDriveName = Runtime.InteropServices.Marshal.PtrToStringAnsi(sDescription)
 
 			'this getting the CD Info of the Drive
-			BASS_CD_INFO_0 = New Un4seen.BassLib21.BassCD.BASS_CD_INFO
+			cdInfo = New Un4seen.BassLib21.BassCD.BASS_CD_INFO
 			' The size is set to the marshalled structure size before the call fills in the
 			' structure.
-			BASS_CD_INFO_0.size = Runtime.InteropServices.Marshal.SizeOf(BASS_CD_INFO_0)
-			Un4seen.BassLib21.BassCD.BASS_CD_GetInfo(intLoop, BASS_CD_INFO_0)
-			If (BASS_CD_INFO_0.rwflags And &H4000000) <> 0 Then
+			cdInfo.size = Runtime.InteropServices.Marshal.SizeOf(cdInfo)
+			Un4seen.BassLib21.BassCD.BASS_CD_GetInfo(intLoop, cdInfo)
+			If (cdInfo.rwflags And &H4000000) <> 0 Then
 				strReadCDG = "True"
 			Else
 				strReadCDG = "False"
 			End If
-			If (BASS_CD_INFO_0.rwflags And &H8000000) <> 0 Then
+			If (cdInfo.rwflags And &H8000000) <> 0 Then
 				strReadInterlace = "True"
 			Else
 				strReadInterlace = "False"
@@ -295,7 +295,7 @@ Public Class Options
 			lstCDGRip.Items.Add(sDriveLetter & " " & sDriveName)
 			lstCDGRip.Items.Add("    Read CD+G: " & strReadCDG.ToString)
 			lstCDGRip.Items.Add("    Read CD+G (Interlaced): " & strReadInterlace.ToString)
-			BASS_CD_INFO_0 = New Un4seen.BassLib21.BassCD.BASS_CD_INFO
+			cdInfo = New Un4seen.BassLib21.BassCD.BASS_CD_INFO
 		Next
 		mResult = Bass1.BASS_Stop()
 		If mResult = False Then
