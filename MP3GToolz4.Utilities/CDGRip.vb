@@ -202,7 +202,7 @@ Public Class CDGRip
     ''' </summary>
     Public Sub CDGToBin(ByVal cdaFilename As String, ByVal formHandle As Integer)
         Dim cdFile As ZenviMex.AppBlocks.WindowsForms.File
-        Dim ext As String
+        Dim outputPath As String
 
         If cdaFilename = "" Then
             Exit Sub
@@ -219,15 +219,15 @@ Public Class CDGRip
 
         cdFile = New ZenviMex.AppBlocks.WindowsForms.File
 
-        ext = cdFile.FixPath(_OutputFolder)
-        If Not Directory.Exists(ext) Then
-            Directory.CreateDirectory(ext)
+        outputPath = cdFile.FixPath(_OutputFolder)
+        If Not Directory.Exists(outputPath) Then
+            Directory.CreateDirectory(outputPath)
         End If
 
         'Determine track and disc numbers
-        ext = ext & _DiscNumber & "\"
-        If Not Directory.Exists(ext) Then
-            Directory.CreateDirectory(ext)
+        outputPath = outputPath & _DiscNumber & "\"
+        If Not Directory.Exists(outputPath) Then
+            Directory.CreateDirectory(outputPath)
         End If
 
         ' The track number is taken from the two characters before a four-character extension:
@@ -238,12 +238,12 @@ Public Class CDGRip
         ' Track numbers below 10 are padded to two digits: disc "SC01", track 5 gives
         ' "SC01-05.bin" in the SC01 folder.
         If _TrackNumber < 10 Then
-            ext = ext & _DiscNumber & "-0" & _TrackNumber.ToString & ".bin"
+            outputPath = outputPath & _DiscNumber & "-0" & _TrackNumber.ToString & ".bin"
         Else
-            ext = ext & _DiscNumber & "-" & _TrackNumber.ToString & ".bin"
+            outputPath = outputPath & _DiscNumber & "-" & _TrackNumber.ToString & ".bin"
         End If
 
-        _OutputFile = ext
+        _OutputFile = outputPath
         RipCDTrack(cdaFilename, formHandle)
 
         ' Each CDGToBin call runs its own BASS Init/Start and Stop/Free pair.
