@@ -61,7 +61,7 @@ Public Class CDGRip
         Dim speed As String = ""
         Dim Length As Integer
         Dim i As Integer
-        Dim kBitsPerSec As Short
+        Dim speedFactor As Short
 
         ' The output is closed even when the rip throws, so the part-made file is not held.
         Try
@@ -100,8 +100,8 @@ Public Class CDGRip
 
                 ' One "x" is 150 KB/s, the 1x CD rate. Example: 1,764,000 B/s / 1000 = 1764, and
                 ' 1764 / 150 = 11.76, which CShort rounds to "12x".
-                kBitsPerSec = CShort(CShort(m_BytesPerSecond / 1000) / 150)
-                speed = kBitsPerSec.ToString & "x"
+                speedFactor = CShort(CShort(m_BytesPerSecond / 1000) / 150)
+                speed = speedFactor.ToString & "x"
                 ST(Percentage.PercentDone(BytesRead, TrackLen), _CancelFlag, speed)
             End While
             Bass.BASS_StreamFree(0)
