@@ -26,7 +26,7 @@ Public Class CueTextFiles
     Public Shared Sub WriteCueFile(ByVal folder As String)
         Dim temp As String
         Dim fileListing As String()
-        Dim ext As String
+        Dim filePath As String
         Dim trackCount As Integer
         temp = ""
         fileListing = Directory.GetFiles(folder, "*.bin")
@@ -51,9 +51,9 @@ Public Class CueTextFiles
 
                 ' The full path goes into the FILE line, upper-cased with the invariant culture,
                 ' so no culture's casing (Turkish "i" to a dotted capital) changes a letter.
-                ext = fileListing(i).ToUpper(System.Globalization.CultureInfo.InvariantCulture)
+                filePath = fileListing(i).ToUpper(System.Globalization.CultureInfo.InvariantCulture)
 
-                temp = temp & "FILE """ & ext & """ BINARY" & vbCrLf
+                temp = temp & "FILE """ & filePath & """ BINARY" & vbCrLf
 
                 ' Track numbers are padded to two digits: 1 gives "TRACK 01", 12 gives "TRACK
                 ' 12".
