@@ -80,23 +80,23 @@ Public Class BinToWav
         Dim BytesDone As Long
         Const LoopMax As Integer = 2352
         Const LoopMaxCDG As Integer = 96
-        Dim a() As Byte
-        Dim a2() As Byte
+        Dim audioBlock() As Byte
+        Dim cdgBlock() As Byte
         Dim a3() As Byte
         Dim TotalBytes As Long
         TotalBytes = CLng(StreamA.Length)
-        ReDim a(LoopMax)
-        ReDim a2(LoopMaxCDG)
+        ReDim audioBlock(LoopMax)
+        ReDim cdgBlock(LoopMaxCDG)
         ReDim a3(CInt(TotalSize))
         WriteWav(bw, CLng(br.BaseStream.Length))
         ' The range includes TotalSize itself. When the length is an exact multiple of 2448, the
         ' last pass gets empty arrays from ReadBytes and writes nothing. A short final block is
         ' written only as far as it goes.
         For pos = 0 To TotalSize Step (LoopMax + LoopMaxCDG)
-            a = br.ReadBytes(LoopMax)
-            a2 = br.ReadBytes(LoopMaxCDG)
-            bw.Write(a)
-            bw2.Write(a2)
+            audioBlock = br.ReadBytes(LoopMax)
+            cdgBlock = br.ReadBytes(LoopMaxCDG)
+            bw.Write(audioBlock)
+            bw2.Write(cdgBlock)
             BytesDone += CLng(LoopMax + LoopMaxCDG)
             ' The percentage is based on the full image length and counts both parts of each
             ' block.
@@ -106,9 +106,9 @@ Public Class BinToWav
         ' What the blocks left unread goes to the audio, unless cancelled. The open streams'
         ' lengths count the buffered bytes; the WAV header's 44 are not from the image.
         If Not _CancelFlag And StreamG.Length + StreamFinal.Length - 44 <> TotalBytes Then
-            ReDim a(CInt(TotalBytes - (StreamG.Length + StreamFinal.Length - 44)))
-            a = br.ReadBytes(a.Length)
-            bw.Write(a)
+            ReDim audioBlock(CInt(TotalBytes - (StreamG.Length + StreamFinal.Length - 44)))
+            audioBlock = br.ReadBytes(audioBlock.Length)
+            bw.Write(audioBlock)
         End If
         br.Close()
         bw.Close()
@@ -140,27 +140,27 @@ Public Class BinToWav
         Dim BytesDone As Long
         Const LoopMax As Integer = 2352
         Const LoopMaxCDG As Integer = 96
-        Dim a() As Byte
-        Dim a2() As Byte
+        Dim audioBlock() As Byte
+        Dim cdgBlock() As Byte
         Dim a3() As Byte
         Dim TotalBytes As Long
         TotalBytes = CLng(StreamA.Length)
-        ReDim a(LoopMax)
-        ReDim a2(LoopMaxCDG)
+        ReDim audioBlock(LoopMax)
+        ReDim cdgBlock(LoopMaxCDG)
         ReDim a3(CInt(TotalSize))
         For pos = 0 To TotalSize Step (LoopMax + LoopMaxCDG)
-            a = br.ReadBytes(LoopMax)
-            a2 = br.ReadBytes(LoopMaxCDG)
-            bw.Write(a)
-            bw2.Write(a2)
+            audioBlock = br.ReadBytes(LoopMax)
+            cdgBlock = br.ReadBytes(LoopMaxCDG)
+            bw.Write(audioBlock)
+            bw2.Write(cdgBlock)
             BytesDone += CLng(LoopMax + LoopMaxCDG)
             ST.Invoke(CInt(Percentage.PercentDone(BytesDone, TotalBytes)), _CancelFlag)
             If _CancelFlag Then Exit For
         Next
         If Not _CancelFlag And StreamG.Length + StreamF.Length <> TotalBytes Then
-            ReDim a(CInt(TotalBytes - (StreamG.Length + StreamF.Length)))
-            a = br.ReadBytes(a.Length)
-            bw.Write(a)
+            ReDim audioBlock(CInt(TotalBytes - (StreamG.Length + StreamF.Length)))
+            audioBlock = br.ReadBytes(audioBlock.Length)
+            bw.Write(audioBlock)
         End If
         br.Close()
         bw.Close()
