@@ -234,15 +234,15 @@ Public Class BinToWav
         BW.Write(wd.dataBlockSize)
     End Sub
     Public Sub DoAction()
-        Dim strFind As String
+        Dim strFolder As String
         ' Outputs go next to the image and take its base name. For example, song.bin gives
         ' song.cdg and song.wav.
-        strFind = Path.GetDirectoryName(_BinFilename)
-        Dim FileT As String
-        FileT = Path.GetFileNameWithoutExtension(_BinFilename)
-        If Not strFind.EndsWith("\") Then strFind += "\"
-        _GraphicsFilename = strFind & FileT & ".cdg"
-        _AudioFilename = strFind & FileT & ".wav"
+        strFolder = Path.GetDirectoryName(_BinFilename)
+        Dim strName As String
+        strName = Path.GetFileNameWithoutExtension(_BinFilename)
+        If Not strFolder.EndsWith("\") Then strFolder += "\"
+        _GraphicsFilename = strFolder & strName & ".cdg"
+        _AudioFilename = strFolder & strName & ".wav"
         Bin2Wav(_BinFilename, _GraphicsFilename, _AudioFilename)
         ' A cancelled split keeps the image and removes the part of the .cdg written.
         If _CancelFlag Then
