@@ -142,7 +142,7 @@ Public Class AudioToBin
                 bw.Write(cdgBuffer(i))
             Next
             BytesDone += LoopMax
-            nStatus = CInt(Percentage.PercentDone(CLng(BytesDone), CLng(TotalBytes)))
+            nStatus = Percentage.PercentDone(BytesDone, TotalBytes)
             ST.Invoke(nStatus, _CancelFlag)
             If _CancelFlag Then Exit Do
             If Bass.BASS_ChannelGetPosition(_StreamID) = Bass.BASS_StreamGetLength(_StreamID) Then Exit Do

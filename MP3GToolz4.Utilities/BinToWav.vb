@@ -75,7 +75,7 @@ Public Class BinToWav
 
         Dim pos As Long
         Dim TotalSize As Long
-        TotalSize = CLng(StreamA.Length)
+        TotalSize = StreamA.Length
 
         Dim BytesDone As Long
         Const LoopMax As Integer = 2352
@@ -84,11 +84,11 @@ Public Class BinToWav
         Dim cdgBlock() As Byte
         Dim a3() As Byte
         Dim TotalBytes As Long
-        TotalBytes = CLng(StreamA.Length)
+        TotalBytes = StreamA.Length
         ReDim audioBlock(LoopMax)
         ReDim cdgBlock(LoopMaxCDG)
         ReDim a3(CInt(TotalSize))
-        WriteWav(bw, CLng(br.BaseStream.Length))
+        WriteWav(bw, br.BaseStream.Length)
         ' The range includes TotalSize itself. When the length is an exact multiple of 2448, the
         ' last pass gets empty arrays from ReadBytes and writes nothing. A short final block is
         ' written only as far as it goes.
@@ -100,7 +100,7 @@ Public Class BinToWav
             BytesDone += CLng(LoopMax + LoopMaxCDG)
             ' The percentage is based on the full image length and counts both parts of each
             ' block.
-            ST.Invoke(CInt(Percentage.PercentDone(BytesDone, CLng(TotalBytes))), _CancelFlag)
+            ST.Invoke(Percentage.PercentDone(BytesDone, TotalBytes), _CancelFlag)
             If _CancelFlag Then Exit For
         Next
         ' What the blocks left unread goes to the audio, unless cancelled. The open streams'
@@ -135,7 +135,7 @@ Public Class BinToWav
 
         Dim pos As Long
         Dim TotalSize As Long
-        TotalSize = CLng(StreamA.Length)
+        TotalSize = StreamA.Length
 
         Dim BytesDone As Long
         Const LoopMax As Integer = 2352
@@ -144,7 +144,7 @@ Public Class BinToWav
         Dim cdgBlock() As Byte
         Dim a3() As Byte
         Dim TotalBytes As Long
-        TotalBytes = CLng(StreamA.Length)
+        TotalBytes = StreamA.Length
         ReDim audioBlock(LoopMax)
         ReDim cdgBlock(LoopMaxCDG)
         ReDim a3(CInt(TotalSize))
@@ -154,7 +154,7 @@ Public Class BinToWav
             bw.Write(audioBlock)
             bw2.Write(cdgBlock)
             BytesDone += CLng(LoopMax + LoopMaxCDG)
-            ST.Invoke(CInt(Percentage.PercentDone(BytesDone, TotalBytes)), _CancelFlag)
+            ST.Invoke(Percentage.PercentDone(BytesDone, TotalBytes), _CancelFlag)
             If _CancelFlag Then Exit For
         Next
         If Not _CancelFlag And StreamG.Length + StreamF.Length <> TotalBytes Then
