@@ -380,9 +380,9 @@ Public Class MP3GToolz
         lProgressitem.Text = ProgressBar1.Value.ToString & "%"
         lProgressTot.Text = ProgressBar2.Value.ToString & "%"
         'Align the labels on the right side
-        lProgressitem.Left = CInt(current - lProgressitem.Width)
-        lProgressTot.Left = CInt(current - lProgressTot.Width)
-        lElapsed.Left = CInt(current - lElapsed.Width)
+        lProgressitem.Left = current - lProgressitem.Width
+        lProgressTot.Left = current - lProgressTot.Width
+        lElapsed.Left = current - lElapsed.Width
         Me.Text = Application.ProductName
         If Not _CancelFlag Then AddToLogText("Operation Complete")
         bStart.Text = "&Start"
@@ -506,9 +506,9 @@ Public Class MP3GToolz
                 lElapsed.Text = "Elapsed Time: " & elapsedTime
             End If
             'Align the labels on the right side
-            lProgressitem.Left = CInt(current - lProgressitem.Width)
-            lProgressTot.Left = CInt(current - lProgressTot.Width)
-            lElapsed.Left = CInt(current - lElapsed.Width)
+            lProgressitem.Left = current - lProgressitem.Width
+            lProgressTot.Left = current - lProgressTot.Width
+            lElapsed.Left = current - lElapsed.Width
             ' This is the only way a cancel reaches the worker. DoEvents comes after it so that a
             ' Cancel click can run during the action and set _CancelFlag for the next callback.
             cancelFlag = _CancelFlag
@@ -717,9 +717,9 @@ Public Class MP3GToolz
             Me.Text = TotalPercent.ToString & "% - " & Application.ProductName
         End If
         'Align the labels on the right side
-        lProgressitem.Left = CInt(current - lProgressitem.Width)
-        lProgressTot.Left = CInt(current - lProgressTot.Width)
-        lElapsed.Left = CInt(current - lElapsed.Width)
+        lProgressitem.Left = current - lProgressitem.Width
+        lProgressTot.Left = current - lProgressTot.Width
+        lElapsed.Left = current - lElapsed.Width
         cancelFlag = _CancelFlag
         Application.DoEvents()
     End Sub
