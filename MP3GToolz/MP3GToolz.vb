@@ -34,8 +34,6 @@ Public Class MP3GToolz
     Private LogFileText As String
 
     Private Sub MP3GToolz_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim ex As System.Exception
-        Dim ex2 As System.Exception
         Try
             Me.Visible = False
             Utility.FormHandle = Me.Handle
@@ -114,7 +112,7 @@ Public Class MP3GToolz
                 PicAd4.Visible = False
                 Try
                     ListBox1.Focus()
-                Catch ex
+                Catch ex As System.Exception
                 End Try
 
             End If
@@ -122,10 +120,10 @@ Public Class MP3GToolz
                 ListBox1.SelectedIndex = 2
                 Call bStart_Click(sender, e)
             End If
-        Catch ex2
+        Catch ex As System.Exception
             ' The original is rewrapped as a plain Exception whose message is its full ToString,
             ' so callers see only System.Exception.
-            Throw New System.Exception(ex2.ToString)
+            Throw New System.Exception(ex.ToString)
         End Try
     End Sub
 
