@@ -99,8 +99,8 @@ Public Class AudioToBin
     Private Sub RenameToBIN(ByVal filename As String, ByVal formHandle As Integer)
         If filename Is Nothing Then Exit Sub
         Dim i As Integer
-        Dim j As Integer
-        Dim b() As Byte
+        Dim bytesRead As Integer
+        Dim audioBlock() As Byte
         Dim cdgBuffer() As Byte
         Dim dataBuffer() As Byte
         Dim TotalBytes As Long
@@ -120,7 +120,7 @@ Public Class AudioToBin
         br = New BinaryReader(fs2)
         DataSize = CInt(fs.Length)
         TotalBytes = DataSize
-        ReDim b(LoopMax)
+        ReDim audioBlock(LoopMax)
         ReDim cdgBuffer(LoopMaxCDG)
         ReDim dataBuffer(DataSize)
         Dim CurrentTime As DateTime = Now
@@ -130,13 +130,13 @@ Public Class AudioToBin
         ' The loop ends when the graphics file has fewer than 96 bytes left, on cancel, or when
         ' the audio stream runs out. A partial graphics block is dropped.
         Do
-            j = Bass.BASS_ChannelGetData(_StreamID, b(0), LoopMax)
+            bytesRead = Bass.BASS_ChannelGetData(_StreamID, audioBlock(0), LoopMax)
             ' A short last read leaves silence, not the previous block's audio, after the bytes read.
-            If j < LoopMax Then Array.Clear(b, Math.Max(j, 0), LoopMax - Math.Max(j, 0))
+            If bytesRead < LoopMax Then Array.Clear(audioBlock, Math.Max(bytesRead, 0), LoopMax - Math.Max(bytesRead, 0))
             cdgBuffer = br.ReadBytes(LoopMaxCDG)
             If cdgBuffer.Length < LoopMaxCDG Then Exit Do
             For i = 0 To LoopMax - 1
-                bw.Write(b(i))
+                bw.Write(audioBlock(i))
             Next
             For i = 0 To cdgBuffer.Length - 1
                 bw.Write(cdgBuffer(i))
@@ -146,7 +146,7 @@ Public Class AudioToBin
             ST.Invoke(nStatus, _CancelFlag)
             If _CancelFlag Then Exit Do
             If Bass.BASS_ChannelGetPosition(_StreamID) = Bass.BASS_StreamGetLength(_StreamID) Then Exit Do
-            If j < LoopMax Then Exit Do
+            If bytesRead < LoopMax Then Exit Do
         Loop
         Bass.BASS_StreamFree(_StreamID)
         bw.Close()
