@@ -215,10 +215,10 @@ Public Class MP3GToolz
 
     Private Sub bOptions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bOptions.Click
         Try
-            Dim f2 As New Options
-            Dim result As DialogResult = f2.ShowDialog(Me)
-            f2.Dispose()
-            f2 = Nothing
+            Dim dlgOptions As New Options
+            Dim result As DialogResult = dlgOptions.ShowDialog(Me)
+            dlgOptions.Dispose()
+            dlgOptions = Nothing
         Catch ex As System.Exception
             MsgBox(ex.ToString)
         Finally
