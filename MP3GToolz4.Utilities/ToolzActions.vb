@@ -83,7 +83,7 @@ Public Class ToolzActions
         ' "hh:mm:ss" for spans under one day, and the first eight characters are kept, e.g. 3725
         ' seconds gives "01:02:05". Callers that take Substring(3, 5) of this get "mm:ss", here
         ' "02:05".
-        Dim ts As TimeSpan = TimeSpan.FromSeconds(DateDiff(DateInterval.Second, _StartTime, Now, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1))
+        Dim ts As TimeSpan = TimeSpan.FromSeconds(DateDiff(DateInterval.Second, _StartTime, Now))
         xRes = ts.ToString
         Return xRes.Substring(0, 8)
     End Function
