@@ -34,8 +34,6 @@ Public Class MP3GToolz
     Private LogFileText As String
 
     Private Sub MP3GToolz_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim ex As System.Exception
-        Dim ex2 As System.Exception
         Try
             Me.Visible = False
             Utility.FormHandle = Me.Handle
@@ -114,7 +112,7 @@ Public Class MP3GToolz
                 PicAd4.Visible = False
                 Try
                     ListBox1.Focus()
-                Catch ex
+                Catch ex As System.Exception
                 End Try
 
             End If
@@ -122,10 +120,10 @@ Public Class MP3GToolz
                 ListBox1.SelectedIndex = 2
                 Call bStart_Click(sender, e)
             End If
-        Catch ex2
+        Catch ex As System.Exception
             ' The original is rewrapped as a plain Exception whose message is its full ToString,
             ' so callers see only System.Exception.
-            Throw New System.Exception(ex2.ToString)
+            Throw New System.Exception(ex.ToString)
         End Try
     End Sub
 
@@ -217,10 +215,10 @@ Public Class MP3GToolz
 
     Private Sub bOptions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bOptions.Click
         Try
-            Dim f2 As New Options
-            Dim result As DialogResult = f2.ShowDialog(Me)
-            f2.Dispose()
-            f2 = Nothing
+            Dim dlgOptions As New Options
+            Dim result As DialogResult = dlgOptions.ShowDialog(Me)
+            dlgOptions.Dispose()
+            dlgOptions = Nothing
         Catch ex As System.Exception
             MsgBox(ex.ToString)
         Finally
@@ -380,9 +378,9 @@ Public Class MP3GToolz
         lProgressitem.Text = ProgressBar1.Value.ToString & "%"
         lProgressTot.Text = ProgressBar2.Value.ToString & "%"
         'Align the labels on the right side
-        lProgressitem.Left = CInt(current - lProgressitem.Width)
-        lProgressTot.Left = CInt(current - lProgressTot.Width)
-        lElapsed.Left = CInt(current - lElapsed.Width)
+        lProgressitem.Left = current - lProgressitem.Width
+        lProgressTot.Left = current - lProgressTot.Width
+        lElapsed.Left = current - lElapsed.Width
         Me.Text = Application.ProductName
         If Not _CancelFlag Then AddToLogText("Operation Complete")
         bStart.Text = "&Start"
@@ -506,9 +504,9 @@ Public Class MP3GToolz
                 lElapsed.Text = "Elapsed Time: " & elapsedTime
             End If
             'Align the labels on the right side
-            lProgressitem.Left = CInt(current - lProgressitem.Width)
-            lProgressTot.Left = CInt(current - lProgressTot.Width)
-            lElapsed.Left = CInt(current - lElapsed.Width)
+            lProgressitem.Left = current - lProgressitem.Width
+            lProgressTot.Left = current - lProgressTot.Width
+            lElapsed.Left = current - lElapsed.Width
             ' This is the only way a cancel reaches the worker. DoEvents comes after it so that a
             ' Cancel click can run during the action and set _CancelFlag for the next callback.
             cancelFlag = _CancelFlag
@@ -717,9 +715,9 @@ Public Class MP3GToolz
             Me.Text = TotalPercent.ToString & "% - " & Application.ProductName
         End If
         'Align the labels on the right side
-        lProgressitem.Left = CInt(current - lProgressitem.Width)
-        lProgressTot.Left = CInt(current - lProgressTot.Width)
-        lElapsed.Left = CInt(current - lElapsed.Width)
+        lProgressitem.Left = current - lProgressitem.Width
+        lProgressTot.Left = current - lProgressTot.Width
+        lElapsed.Left = current - lElapsed.Width
         cancelFlag = _CancelFlag
         Application.DoEvents()
     End Sub
