@@ -201,7 +201,7 @@ Public Class VisCircle
         Dim FFT(GraphWidth * 3) As Single
 
         ' The spectrum is drawn only while the channel is playing.
-        If Bass.BASS_ChannelIsActive(StreamID) <> Bass.BASS_ACTIVE.ACTIVE_PLAYING Then
+        If Bass.BASS_ChannelIsActive(StreamID) <> Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then
             WhitePen.Dispose()
             PinkPen.Dispose()
             Exit Sub

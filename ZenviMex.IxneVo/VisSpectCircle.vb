@@ -199,7 +199,7 @@ Public Class VisSpectCircle
         Dim FFT(GraphWidth * 3) As Single
 
         ' With no playing channel the frame keeps only the black background and the circle.
-        If Bass.BASS_ChannelIsActive(StreamID) <> Bass.BASS_ACTIVE.ACTIVE_PLAYING Then
+        If Bass.BASS_ChannelIsActive(StreamID) <> Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then
             WhitePen.Dispose()
             PinkPen.Dispose()
             Exit Sub
