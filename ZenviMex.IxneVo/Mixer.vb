@@ -16,11 +16,8 @@
 		Dim dwControlType As Integer
 		Dim fdwControl As Integer
 		Dim cMultipleItems As Integer
-		''' <summary>
-		''' The sizes 16 and 64 must stay equal to MIXER_SHORT_NAME_CHARS and MIXER_LONG_NAME_CHARS.
-		''' </summary>
-		<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=16)> Public szShortName As String
-		<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=64)> Public szName As String
+		<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=MIXER_SHORT_NAME_CHARS)> Public szShortName As String
+		<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=MIXER_LONG_NAME_CHARS)> Public szName As String
 		Dim lMinimum As Integer
 		Dim lMaximum As Integer
 		<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U4)> Public reserved As Integer
@@ -39,14 +36,14 @@
 		Dim cChannels As Integer
 		Dim cConnections As Integer
 		Dim cControls As Integer
-		<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=16)> Public szShortName As String
-		<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=64)> Public szName As String
+		<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=MIXER_SHORT_NAME_CHARS)> Public szShortName As String
+		<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=MIXER_LONG_NAME_CHARS)> Public szName As String
 		Dim dwType As Integer
 		Dim dwDeviceID As Integer
 		Dim wMid As Integer
 		Dim wPid As Integer
 		Dim vDriverVersion As Integer
-		<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=32)> Public szPname As String
+		<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=MAXPNAMELEN)> Public szPname As String
 	End Structure
 	''' <summary>
 	''' A details buffer holds one of these per channel, so cbDetails is 4.
@@ -73,7 +70,7 @@
 		''' <summary>
 		''' VBFixedString only affects VB file I/O. MarshalAs sets the interop size.
 		''' </summary>
-		<VBFixedString(32), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=32)> Dim szPname As String
+		<VBFixedString(MAXPNAMELEN), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=MAXPNAMELEN)> Dim szPname As String
 		Dim fdwSupport As Integer
 		Dim cDestinations As Integer
 	End Structure
@@ -571,7 +568,7 @@
 
 		' SizeOf gives the marshalled size, which tells winmm how big the buffer is. With ANSI
 		' strings that is 2+2+4+32+4+4 = 48 bytes. The return code is not checked.
-		Dim Result As Object = mixerGetDevCaps(MixID, pmxCaps, System.Runtime.InteropServices.Marshal.SizeOf(pmxCaps))
+		mixerGetDevCaps(MixID, pmxCaps, System.Runtime.InteropServices.Marshal.SizeOf(pmxCaps))
 		Return pmxCaps.szPname
 	End Function
 

@@ -403,7 +403,7 @@ Public Class MixerLine
         ' rather than holding the previous line's names.
         _Name = ""
         _ShortName = ""
-        If (0 = mmRes) Then
+        If (MMSYSERR_NOERROR = mmRes) Then
             _Name = mxl.szName
             _ShortName = mxl.szShortName
 
@@ -427,7 +427,7 @@ Public Class MixerLine
             ' Get all the volume controls for the line
             ' associated with speakers
             mmRes = mixerGetLineControlsA(hmixer, mxlc, MIXER_GETLINECONTROLSF_ONEBYTYPE)
-            If (0 = mmRes) Then
+            If (MMSYSERR_NOERROR = mmRes) Then
                 bRes = True
                 ' Copy the control from unmanaged memory into mxc. The caller needs its
                 ' dwControlID, lMinimum and lMaximum.
@@ -505,7 +505,7 @@ Public Class MixerLine
         ' holds nothing to release.
         Marshal.StructureToPtr(cdu, mxcd.paDetails, False)
         mmRes = mixerSetControlDetails(hmixer, mxcd, MIXER_SETCONTROLDETAILSF_VALUE)
-        If (0 = mmRes) Then
+        If (MMSYSERR_NOERROR = mmRes) Then
             bRes = True
         Else
             bRes = False
