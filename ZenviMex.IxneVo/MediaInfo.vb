@@ -38,14 +38,12 @@ Public Class MediaInfo
         If Not fp.EndsWith("\") Then fp &= "\"
         m_MusicManager.QueryCriteria.And(JoinPath.DJMusic.Columns.Filename, fn, MatchType.Exact)
         m_MusicManager.QueryCriteria.And(JoinPath.DJMusic.Columns.FilePath, fp, MatchType.StartsWith)
-        Dim myMusic As DJMusic
         Dim tbl As DJMusic = m_MusicManager.GetDJMusic()
         If tbl Is Nothing Then
             m_MusicManager = Nothing
             Return Nothing
         End If
-        myMusic = tbl
-        Return myMusic
+        Return tbl
     End Function
 
     ''' <summary>
@@ -56,13 +54,11 @@ Public Class MediaInfo
         Dim m_MusicManager As New DataManager(sqlConn)
         m_MusicManager.QueryCriteria.And(JoinPath.DJMusic.Columns.Filename, Path.GetFileName(filename), MatchType.Exact)
         m_MusicManager.QueryCriteria.And(JoinPath.DJMusic.Columns.FilePath, Path.GetDirectoryName(filename).Substring(2), MatchType.StartsWith)
-        Dim myMusic As DJMusic
         Dim tbl As DJMusic = m_MusicManager.GetDJMusic()
         If tbl Is Nothing Then
             m_MusicManager = Nothing
             Return Nothing
         End If
-        myMusic = tbl
-        Return myMusic
+        Return tbl
     End Function
 End Class

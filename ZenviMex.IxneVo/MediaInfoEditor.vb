@@ -109,18 +109,14 @@ Public Class MediaInfoEditor
     ''' Handles the click only, so passing the mouse over the picture leaves the rating as chosen.
     ''' </summary>
     Private Sub pRating_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pRating.MouseDown
-        Dim x As Integer = 0
         ' pRating is 65 px wide, so dividing by 13 gives six slots for indices 0 to 5. The Integer
         ' assignment rounds, so e.X = 6 gives 0.46 and index 0, and e.X = 7 gives 0.54 and index
         ' 1.
-        x = e.X / 13
-        tRating.SelectedIndex = x
+        tRating.SelectedIndex = e.X / 13
     End Sub
 
     Private Sub tRating_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tRating.SelectedIndexChanged
-        Dim x As Integer = 0
-        x = tRating.SelectedIndex
-        Select Case x
+        Select Case tRating.SelectedIndex
             Case 0
                 pRating.Image = Rating0.Image
             Case 1
@@ -180,8 +176,7 @@ Public Class MediaInfoEditor
 
         'Rating
         For c = 0 To 5
-            Dim rate = Song.Rating
-            If rate.ToString = c.ToString Then
+            If Song.Rating.ToString = c.ToString Then
                 tRating.SelectedIndex = c
             End If
         Next
