@@ -124,13 +124,13 @@ Public Class VisSpectScope
         ' level. At width 350 it spans x 210..340.
         graph.FillRectangle(Brushes.White, hRight, v, 130, 10)
         graph.FillRectangle(linGrBrush, hRight + 1, v + 1, 128, 8)
-        graph.FillRectangle(Brushes.Black, CInt(hRight + 1 + LeftLevel), v + 1, 128 - LeftLevel, 8)
-        graph.FillRectangle(Brushes.Pink, CInt(hRight + 1 + PeakLeft), v + 1, 2, 8)
+        graph.FillRectangle(Brushes.Black, hRight + 1 + LeftLevel, v + 1, 128 - LeftLevel, 8)
+        graph.FillRectangle(Brushes.Pink, hRight + 1 + PeakLeft, v + 1, 2, 8)
 
         graph.FillRectangle(Brushes.White, vRight, vBottom, 130, 10)
         graph.FillRectangle(linGrBrush, vRight + 1, vBottom + 1, 128, 8)
-        graph.FillRectangle(Brushes.Black, CInt(vRight + 1 + RightLevel), vBottom + 1, 128 - RightLevel, 8)
-        graph.FillRectangle(Brushes.Pink, CInt(vRight + 1 + PeakRight), vBottom + 1, 2, 8)
+        graph.FillRectangle(Brushes.Black, vRight + 1 + RightLevel, vBottom + 1, 128 - RightLevel, 8)
+        graph.FillRectangle(Brushes.Pink, vRight + 1 + PeakRight, vBottom + 1, 2, 8)
         Try
             linGrBrush.Dispose()
             z.Dispose()

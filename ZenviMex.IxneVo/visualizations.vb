@@ -103,7 +103,6 @@ Public Class Visualizations
         Dim p As New Pen(Color.Azure, 2)
         Dim p2 As New Pen(Color.BlueViolet, 2)
         Dim fft(1023) As Single
-        Dim b0 As Integer
 
         If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then p.Dispose() : p2.Dispose() : Exit Sub
         Bass.BASS_ChannelGetData(_StreamID, fft(0), &H80000001)
@@ -135,7 +134,6 @@ Public Class Visualizations
         Dim p As New Pen(Color.Red, 5)
         Dim p2 As New Pen(Color.Yellow, 5)
         Dim fft(1023) As Single
-        Dim b0 As Integer
 
         If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then p.Dispose() : p2.Dispose() : Exit Sub
         Bass.BASS_ChannelGetData(_StreamID, fft(0), &H80000001)
@@ -162,7 +160,6 @@ Public Class Visualizations
     Private Sub DrawGreenCircles()
         Dim p As New Pen(Color.Green, 2)
         Dim fft(1023) As Single
-        Dim b0 As Integer
         Dim rnd As Random
         Dim yy As Integer
 
@@ -207,7 +204,6 @@ Public Class Visualizations
         Dim p As New Pen(Color.White, 2)
         Dim p2 As New Pen(Color.Pink, 2)
         Dim fft(GraphWidth * 3) As Single
-        Dim b0 As Integer
         Dim barHeight As Integer
 
         If Bass.BASS_ChannelIsActive(_StreamID) <> Un4seen.BassLib21.Bass.BASS_ACTIVE.BASS_ACTIVE_PLAYING Then p.Dispose() : p2.Dispose() : Exit Sub
@@ -275,7 +271,6 @@ Public Class Visualizations
         Dim reg As Drawing2D.LinearGradientBrush
         Dim level As Integer = 0
         Dim fft(GraphWidth * 3) As Single
-        Dim b0 As Integer
         Dim Left As Integer = 0
         Dim Right As Integer = 0
         Dim Top As Integer = 10
@@ -376,7 +371,6 @@ Public Class Visualizations
     Private Sub DrawLevelCircle()
         Dim p As New Pen(Color.Green, 2)
         Dim fft(1023) As Single
-        Dim b0 As Integer
         Dim rnd As Random
         Dim yy As Integer
 
