@@ -1,7 +1,7 @@
 Imports System.IO
 
 ''' <summary>
-''' Drive and file helpers called by 006 ToolzActions and by Log.
+''' Drive and file helpers called by ToolzActions (MP3GToolz4.Utilities) and by Log.
 ''' </summary>
 Public Class Utils
 
