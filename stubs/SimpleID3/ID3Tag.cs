@@ -1,4 +1,4 @@
-// Stand-in for the ID3 reader ck.SimpleID3 (ID3Tag) that 002's SimpleID3 calls: reads through TagLibSharp.
+// Stand-in for the ID3 reader ck.SimpleID3 (ID3Tag) that ZenviMex.IxneVo's SimpleID3 calls: reads through TagLibSharp.
 namespace ck.SimpleID3 {
     public class ID3Tag {
         public bool HasTag;

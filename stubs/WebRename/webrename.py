@@ -1,5 +1,5 @@
 #!/usr/bin/env python3
-"""Stand-in for the rename web service behind 006's WebRename.
+"""Stand-in for the rename web service behind MP3GToolz4.Utilities' WebRename.
 GET <any path>?name=<file name without extension> looks the name up (case-insensitively) in a
 catalogue file, one track a line: file name, artist, title, disc, track, separated by tabs. It
 answers a DataSet as XML with its schema, as a DataSet web service does:

@@ -1,6 +1,6 @@
 /* Stand-in for the mixer functions of winmm.dll: one mixer device, no sound hardware.
    It holds the speakers destination and its source lines, each with one volume control
-   (0..65535) whose value it keeps. The structures are laid out as 002's Declares marshal them
+   (0..65535) whose value it keeps. The structures are laid out as ZenviMex.IxneVo's Declares marshal them
    (ANSI strings, natural packing; MIXERLINE's wMid and wPid are 4 bytes there). The handle of
    the device is its ID, 0. */
 #include <string.h>

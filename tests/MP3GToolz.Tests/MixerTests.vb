@@ -1,7 +1,7 @@
 Imports Xunit
 Imports ZenviMex.IxneVo
 
-' 002 Mixer and MixerLine on the winmm stand-in (stubs/native): one device, speakers with wave,
+' ZenviMex.IxneVo's Mixer and MixerLine on the winmm stand-in (stubs/native): one device, speakers with wave,
 ' microphone, CD audio, line in and synth lines, each with a volume control 0..65535.
 Public Class MixerTests
 
